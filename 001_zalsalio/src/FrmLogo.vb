@@ -417,7 +417,7 @@ Public Class FrmLogo
             ' plus one. For example "007" gives 8. SubRefreshAll below rewrites TextBox3 in padded
             ' form from parLatestMsgOut.
             TextBox3.Text = Val(TextBox3.Text) + 1.ToString("00#")
-            Parameters.parLatestMsgOut = Val(TextBox3.Text)
+            If lngEditMode = 0 Then Parameters.parLatestMsgOut = Val(TextBox3.Text)
 
             SubRefreshAll()
         Catch ex As Exception
@@ -527,7 +527,6 @@ errorExit:
             ' Id stays in the table, hidden, because the edit and delete handlers read it from the
             ' row.
             .Columns("Id").Visible = False
-            .Columns("Id").Width = 0
 
             With .Columns("Callsign")
                 .Width = 100

@@ -1715,8 +1715,8 @@ Module BasNavy
     End Function
 
     ''' <summary>
-    ''' Builds a DateTime from ADIF QSO_DATE (YYYYMMDD) and TIME_ON. The time uses only its first
-    ''' two and last two characters, so 0930 gives 09:30:00.
+    ''' Builds a DateTime from ADIF QSO_DATE (YYYYMMDD) and TIME_ON. The time uses its first four
+    ''' characters, so 0930 and 093015 both give 09:30:00.
     ''' </summary>
     Public Function ConDateADIF(ByVal strDateData As String, ByVal strTimeData As String) As DateTime
         Dim strDate As String
@@ -1728,7 +1728,7 @@ Module BasNavy
             strDate = ConvertDate(strDateData)
             strTime = strTimeData
             If Len(strTime) = 3 Then strTime = "0" & strTime
-            strTime = Left(strTime, 2) & ":" & Right(strTime, 2) & ":00"
+            strTime = Left(strTime, 2) & ":" & Mid(strTime, 3, 2) & ":00"
             strSQLDate = strDate & " " & strTime
             dtmResult = CDate(strSQLDate)
             Return dtmResult
@@ -2147,7 +2147,7 @@ Module BasNavy
                 tw.WriteLine("")
 
                 While adoRs.Read()
-                    Dim qBand As String = BasDataTools.GetValueOrDefault(Of String)(adoRs, "qBand")
+                    Dim qBand As String = BasDataTools.GetValueOrDefault(Of String)(adoRs, "qBand") & "m"
                     Dim qMode As String = BasDataTools.GetValueOrDefault(Of String)(adoRs, "qMode")
                     Dim qDate As String = Format(BasDataTools.GetValueOrDefault(Of DateTime)(adoRs, "qDate"), "yyyyMMdd")
                     Dim qUtc As String = Format(BasDataTools.GetValueOrDefault(Of DateTime)(adoRs, "qDate"), "HHmmss")

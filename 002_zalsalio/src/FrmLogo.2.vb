@@ -397,7 +397,7 @@ Partial Public Class FrmLogo
                             Select Case strClass1
 
                                 Case "CONTEST"
-                                    .lContest() = "NAVAL"
+                                    .lContest = "NAVAL"
                                 Case "CALLSIGN"
                                     .lCallsign = Trim(strData2(1))
                                 Case "MEMBER-NRO"
@@ -517,7 +517,7 @@ Partial Public Class FrmLogo
         Dim openFileDialog As New OpenFileDialog()
 
         ' The filter follows the extension of the database file in use.
-        If strDatabase = "zalsalio.mdb" Then
+        If strDatabase.EndsWith(".mdb") Then
             openFileDialog.Filter = "Access-databases (*.mdb)|*.mdb"
         Else
             openFileDialog.Filter = "Access-databases (*.accdb)|*.accdb"
@@ -600,7 +600,9 @@ Partial Public Class FrmLogo
 
     End Sub
 
-    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseClick
+    Public selectedRowIndex As Integer
+
+    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseUp
 
         Try
 
@@ -651,7 +653,7 @@ Partial Public Class FrmLogo
         End Try
     End Sub
 
-    Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellContentDoubleClick
+    Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
         Dim selectedCellRow = DataGridView1.Rows(e.RowIndex)
 
         lngEditMode = CLng(selectedCellRow.Cells("Id").Value)
@@ -705,6 +707,8 @@ Partial Public Class FrmLogo
 
     End Sub
 
+    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Const EM_SETMARGINS As Integer = &HD3
 
     Private Sub SetComboBoxMargin(cb As ComboBox, marginPx As Integer)
         ' wParam 1 is EC_LEFTMARGIN, so only the left margin changes, taken from the low word of

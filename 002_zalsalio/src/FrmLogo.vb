@@ -79,10 +79,10 @@ Partial Public Class FrmLogo
 
             Members = Nothing : Members = New ClsAccesMembers : Members.SubReadMembers()
 
-            ' Without the station's own callsign, the form opens on tab 2 instead of the logging
-            ' tab.
+            ' Without the station's own callsign, the form opens on the parameters tab instead of
+            ' the logging tab.
             If TextBox4.Text = "" Then
-                TabControl1.SelectedIndex = 2
+                TabControl1.SelectedIndex = 1
             Else
                 TabControl1.SelectedIndex = 0
             End If
@@ -509,7 +509,6 @@ Partial Public Class FrmLogo
             .DataSource = dt
 
             .Columns("Id").Visible = False
-            .Columns("Id").Width = 0
 
             .Columns("Date").Width = 110
             .Columns("Date").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
