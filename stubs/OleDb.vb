@@ -452,12 +452,19 @@ Namespace Global.System.Data.OleDb
 
         Protected Overrides Function ExecuteDbDataReader(behavior As CommandBehavior) As DbDataReader
             Try
-                Dim reader As New OleDbDataReader(Sqlite(Translate(CommandText), True).ExecuteReader(), cnn)
+                Dim reader As OleDbDataReader = NewReader(Sqlite(Translate(CommandText), True).ExecuteReader())
                 cnn.Readers.Add(reader)
                 Return reader
             Catch ex As SqliteException
                 Throw New OleDbException(ex.Message, ex)
             End Try
+        End Function
+
+        ''' <summary>
+        ''' The reader of a result; the SqlClient stand-in gives its own type.
+        ''' </summary>
+        Protected Overridable Function NewReader(ByVal rs As SqliteDataReader) As OleDbDataReader
+            Return New OleDbDataReader(rs, cnn)
         End Function
 
         Public Overrides Function ExecuteScalar() As Object

@@ -1,7 +1,8 @@
 -- Stand-in for the contest's SQL Server database (navalmembers), as an SQLite file that the
 -- SqlClient stand-in (stubs/SqlClient.vb) opens. The tables hold the columns the programs read and
 -- write; the sample rows give a few members and a contest window from yesterday to tomorrow,
--- counted from when this script runs, with E-Logs allowed until the deadline a week on.
+-- counted from when this script runs, with E-Logs allowed until the deadline a week on. The
+-- switches (Allowelog, Allowtest, Allowreply) hold Visual Basic's True, -1, when set.
 -- Create it with: sqlite3 /path/server.db < stubs/server.sql
 
 CREATE TABLE members (Id INTEGER PRIMARY KEY AUTOINCREMENT, Callsign NVARCHAR(20) NOT NULL,
@@ -40,5 +41,5 @@ INSERT INTO members (Callsign, Name, Reference, Pref, Suff, Status) VALUES
   ('YO4DD', NULL, 'YO41', 'YO', 41, 'Member');
 
 INSERT INTO ContestParameters VALUES ('NAVAL', datetime('now', 'localtime', '-1 day'),
-  datetime('now', 'localtime', '+1 day'), datetime('now', 'localtime', '+7 days'), 1, 0, 0,
-  '', '', '', 0, 0, date('now', 'localtime'));
+  datetime('now', 'localtime', '+1 day'), datetime('now', 'localtime', '+7 days'), -1, 0, 0,
+  '', '', '', 0, 0, datetime('now', 'localtime', 'start of day'));

@@ -95,7 +95,7 @@ Public Class FrmLogo
             If Not AllowELogs Then
                 SendLogDirectAsELogToolStripMenuItem.Enabled = False
             Else
-                SendLogDirectAsELogToolStripMenuItem.Enabled = True
+                SendLogDirectAsELogToolStripMenuItem.Enabled = Not FcnDeadlineOver()
             End If
 
             ChkRealTime.Checked = FcnCheckContestTime()
@@ -1204,7 +1204,7 @@ errorExit:
 
     End Sub
 
-    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseClick
+    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseUp
 
         Try
 
@@ -1262,7 +1262,7 @@ errorExit:
     ''' Loads the row into the entry fields for editing. Real Time is switched off so the timer does
     ''' not overwrite the QSO's time.
     ''' </summary>
-    Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellContentDoubleClick
+    Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
 
         ' Käyttäjä valitsi rivin, tietojen noutaminen
         Dim selectedRow As DataGridViewRow = DataGridView1.Rows(e.RowIndex)

@@ -2509,7 +2509,7 @@ Module BasNavy
         ' Access date literals use # delimiters, and the year-first format keeps them independent
         ' of regional settings.
         Dim rowCountFiltered As Integer = GetRowCountOld(
-        "SELECT id FROM Qsos WHERE qDate BETWEEN #" & ContestStartTime.ToString("yyyy-MM-dd HH:mm:ss") & "# AND #" & ContestEndTime.ToString("yyyy-MM-dd HH:mm:ss") & "#")
+        "SELECT id FROM Qsos WHERE qDate BETWEEN #" & ContestStartTime.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "# AND #" & ContestEndTime.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#")
         If rowCountAll = rowCountFiltered Then
             Return True
         Else

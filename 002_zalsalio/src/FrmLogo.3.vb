@@ -324,7 +324,7 @@ Partial Public Class FrmLogo
 
             ' The query returns one row per distinct band. Exactly one row means Single Band, and
             ' any other count is reported as All Band.
-            Dim NumRows = GetRowCount("Select Count(qBand) from Qsos Group by qBand")
+            Dim NumRows = GetRowCountOld("Select Count(qBand) from Qsos Group by qBand")
 
             If NumRows = 1 Then
                 oSend.lOpBand = "Single Band"
@@ -332,7 +332,7 @@ Partial Public Class FrmLogo
                 oSend.lOpBand = "All Band"
             End If
 
-            Dim NumRowsMode = GetRowCount("Select Count(qMode) from Qsos Group by qMode")
+            Dim NumRowsMode = GetRowCountOld("Select Count(qMode) from Qsos Group by qMode")
 
             ' With more than one mode group the log is Mixed. Otherwise the single mode value read
             ' from the table is sent.

@@ -94,7 +94,7 @@ Partial Public Class FrmLogo
             If Not AllowELogs Then
                 SendLogDirectAsELogToolStripMenuItem.Enabled = False
             Else
-                SendLogDirectAsELogToolStripMenuItem.Enabled = True
+                SendLogDirectAsELogToolStripMenuItem.Enabled = Not FcnDeadlineOver()
             End If
 
             ' Real-time entry is ticked only when FcnCheckContestTime is true.

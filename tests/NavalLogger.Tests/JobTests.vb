@@ -95,7 +95,7 @@ Public Class JobTests
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005")
-        Raise(Frm.DataGridView1, "OnCellContentDoubleClick", New DataGridViewCellEventArgs(1, 1))
+        Raise(Frm.DataGridView1, "OnCellDoubleClick", New DataGridViewCellEventArgs(1, 1))
         Assert.Equal({"OH2XY", "MI12", "001"}, {Frm.TextBox1.Text, Frm.TextBox2.Text, Frm.TextBox3.Text})
         Frm.TextBox2.Text = "006"
         Using New Dialogs()

@@ -44,7 +44,7 @@ Public Class LogRuleTests
     <Fact>
     Public Sub SerialsStepOnAndAnEditKeepsTheNext()
         LogThree()
-        Raise(Frm.DataGridView1, "OnCellContentDoubleClick", New DataGridViewCellEventArgs(1, 2))
+        Raise(Frm.DataGridView1, "OnCellDoubleClick", New DataGridViewCellEventArgs(1, 2))
         Frm.TextBox2.Text = "MI13"
         Using New Dialogs()
             Frm.Button1.PerformClick()
@@ -62,7 +62,7 @@ Public Class LogRuleTests
         Assert.Empty(LogQso("OH2XY", "MI12", "80", "SSB"))
         Assert.Empty(LogQso("OH2XY", "MI12", "40"))
         Assert.Equal({"Duplicate: Duplicate QSO"}, LogQso("OH2XY", "MI12"))
-        Raise(Frm.DataGridView1, "OnCellContentDoubleClick", New DataGridViewCellEventArgs(1, 1))
+        Raise(Frm.DataGridView1, "OnCellDoubleClick", New DataGridViewCellEventArgs(1, 1))
         Frm.CboMode.Text = "CW"
         Using d As New Dialogs()
             Frm.Button1.PerformClick()

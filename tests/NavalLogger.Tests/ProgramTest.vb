@@ -3,10 +3,9 @@ Imports zalsalio
 
 ''' <summary>
 ''' Starts Naval Logger as a first start does: no database, no backups, no written logs in the
-''' program folder, and no server (the connection string points at a closed local port, so the
-''' program runs offline at once instead of waiting for a name lookup). The window is shown so
-''' buttons take clicks; its timer is stopped so the first-tick member prompt comes only where a
-''' test asks for it.
+''' program folder, and the contest server's database only where the test asks for it (else the
+''' program runs offline). The window is shown so buttons take clicks; its timer is stopped so
+''' the first-tick member prompt comes only where a test asks for it.
 ''' </summary>
 Public MustInherit Class ProgramTest
     Implements IDisposable
@@ -15,7 +14,7 @@ Public MustInherit Class ProgramTest
     Protected Frm As FrmLogo
     Private dtmQso As Date = Date.UtcNow.AddHours(-1)
 
-    Protected Sub New()
+    Protected Sub New(Optional ByVal blnServer As Boolean = False)
         ' The program's folder as the exe has it; the runner's base directory lacks the final "/".
         strAppFolder = Folder
         Environment.CurrentDirectory = Folder
@@ -24,7 +23,7 @@ Public MustInherit Class ProgramTest
                 File.Delete(f)
             Next
         Next
-        connectionStringSQL = "User ID=none;Password=none;Data Source=127.0.0.1,1;Connect Timeout=1"
+        SetServer(blnServer)
         Parameters = New ClsParameters
         Frm = New FrmLogo()
         Frm.Timer1.Stop()
@@ -85,7 +84,7 @@ Public MustInherit Class ProgramTest
     End Function
 
     Protected Sub ClickRow(ByVal intRow As Integer, ByVal button As MouseButtons)
-        Raise(Frm.DataGridView1, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, intRow, 5, 5, New MouseEventArgs(button, 1, 5, 5, 0)))
+        Raise(Frm.DataGridView1, "OnCellMouseUp", New DataGridViewCellMouseEventArgs(1, intRow, 5, 5, New MouseEventArgs(button, 1, 5, 5, 0)))
     End Sub
 
     ''' <summary>

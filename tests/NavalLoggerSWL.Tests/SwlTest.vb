@@ -3,7 +3,7 @@ Imports zalsalio
 
 ''' <summary>
 ''' Starts Naval Logger SWL as a first start does: no database, backups, logs or Cabrillo files in
-''' the program folder, and no server (a closed local port, so the program runs offline at once).
+''' the program folder, and the contest server's database only where the test asks for it.
 ''' The window is shown so buttons take clicks; its timer is stopped so the first-tick member
 ''' prompt comes only where a test asks for it.
 ''' </summary>
@@ -14,7 +14,7 @@ Public MustInherit Class SwlTest
     Protected Frm As FrmLogo
     Private dtmQso As Date = New Date(2026, 12, 5, 10, 0, 0)
 
-    Protected Sub New()
+    Protected Sub New(Optional ByVal blnServer As Boolean = False)
         strAppFolder = Folder
         ' Backups are written to the current folder, the exe's folder when started from there.
         Environment.CurrentDirectory = Folder
@@ -23,7 +23,7 @@ Public MustInherit Class SwlTest
                 File.Delete(f)
             Next
         Next
-        connectionStringSQL = "User ID=none;Password=none;Data Source=127.0.0.1,1;Connect Timeout=1"
+        SetServer(blnServer)
         Parameters = New ClsParameters
         Start()
     End Sub
