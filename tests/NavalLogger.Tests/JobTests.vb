@@ -1,8 +1,7 @@
 Imports zalsalio
 
 ''' <summary>
-''' One test a job of Naval Logger (shared/JOBS.md L1-L16, L19-L21, L23, L24), each from the
-''' user's input. L22 (Help) is left out: Mono 6.8 never runs the URL opener (see stubs/xdg-open).
+''' One test a job of Naval Logger (shared/JOBS.md L1-L16, L19-L24), each from the user's input.
 ''' </summary>
 Public Class JobTests
     Inherits ProgramTest
@@ -312,19 +311,16 @@ Public Class JobTests
         Assert.Equal(before + 1, traced())
     End Sub
 
-    Private Shared Function Opened(ByVal strWhat As String) As String
-        Dim record = Path.Combine(Path.GetTempPath(), "naval-logger-opened.txt")
-        Dim until = Date.Now.AddSeconds(10)
-        While Date.Now < until
-            If File.Exists(record) AndAlso File.ReadAllText(record).Contains(strWhat) Then Return strWhat
-            Threading.Thread.Sleep(100)
-        End While
-        Return If(File.Exists(record), File.ReadAllText(record), "")
-    End Function
+    <Fact>
+    Public Sub L22_HelpHandsTheInstructionsToTheBrowser()
+        File.Delete(Record)
+        Frm.HelpToolStripMenuItem.PerformClick()
+        Assert.Equal("xdg-open https://www.navallogger.example/navalloggerinstructions.htm", Opened("xdg-open https://www.navallogger.example/navalloggerinstructions.htm"))
+    End Sub
 
     <Fact>
     Public Sub L23_OpenFolderHandsTheProgramFolderToExplorer()
-        File.Delete(Path.Combine(Path.GetTempPath(), "naval-logger-opened.txt"))
+        File.Delete(Record)
         Frm.OpenFolderToolStripMenuItem1.PerformClick()
         Dim strFolder = Path.GetDirectoryName(Application.ExecutablePath)
         Assert.Equal("explorer.exe " & strFolder, Opened("explorer.exe " & strFolder))

@@ -219,7 +219,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S14_ClockAboutFolderAndClose()
+    Public Sub S14_ClockAboutFolderHelpAndClose()
         Frm.ChkRealTime.Checked = True
         Frm.DateTimePicker1.Value = New Date(2020, 1, 1)
         Using d As New Dialogs(DialogResult.No)
@@ -238,14 +238,13 @@ Public Class SwlJobTests
             Assert.StartsWith("Naval Contest Logger: Version: " & My.Application.Info.Version.ToString, d.Shown.Single())
         End Using
         Assert.Equal(before + 1, traces())
-        Dim opened = Path.Combine(If(Environment.GetEnvironmentVariable("TMPDIR"), "/tmp"), "naval-logger-opened.txt")
-        File.Delete(opened)
+        File.Delete(Record)
         Frm.OpenFolderToolStripMenuItem1.PerformClick()
-        For i = 1 To 50
-            If File.Exists(opened) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Assert.Equal("explorer.exe " & Path.GetDirectoryName(Application.ExecutablePath), File.ReadAllText(opened).Trim())
+        Dim strFolder = "explorer.exe " & Path.GetDirectoryName(Application.ExecutablePath)
+        Assert.Equal(strFolder, Opened(strFolder))
+        Frm.HelpToolStripMenuItem.PerformClick()
+        Dim strHelp = "xdg-open https://www.swl-logger.example/navalloggerswlinstructions.htm"
+        Assert.Equal(strHelp, Opened(strHelp))
         Frm.CboBand.Text = "20"
         Frm.Close()
         Assert.Equal("20", Parameters.parBand)
