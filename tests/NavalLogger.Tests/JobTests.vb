@@ -282,18 +282,12 @@ Public Class JobTests
         Frm.DateTimePicker1.Value = New Date(2020, 1, 1)
         Frm.Timer1.Start()
         Using d As New Dialogs(DialogResult.No)
-            Dim until = Date.Now.AddSeconds(2)
-            While Date.Now < until
-                Application.DoEvents()
-            End While
+            Dialogs.Pump(2)
             Assert.Contains("Update Memberlist: Memberlist needs updating!", d.Shown)
             Assert.InRange(Frm.DateTimePicker1.Value, DateTime.UtcNow.AddMinutes(-1), DateTime.UtcNow)
             Frm.ChkRealTime.Checked = False
             Frm.DateTimePicker1.Value = New Date(2020, 1, 1)
-            until = Date.Now.AddSeconds(1)
-            While Date.Now < until
-                Application.DoEvents()
-            End While
+            Dialogs.Pump(1)
         End Using
         Frm.Timer1.Stop()
         Assert.Equal(New Date(2020, 1, 1), Frm.DateTimePicker1.Value)

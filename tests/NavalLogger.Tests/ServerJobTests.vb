@@ -20,10 +20,7 @@ Public Class ServerJobTests
     Private Function Ticks(ParamArray answers As DialogResult()) As List(Of String)
         Using d As New Dialogs(answers)
             Frm.Timer1.Start()
-            Dim until = Date.Now.AddSeconds(3)
-            While Date.Now < until
-                Application.DoEvents()
-            End While
+            Dialogs.Pump(3)
             Frm.Timer1.Stop()
             Return d.Shown
         End Using

@@ -21,10 +21,7 @@ Public Class SwlServerTests
     Public Sub S11_MemberListIsReadFromTheServer()
         Using d As New Dialogs(DialogResult.Yes)
             Frm.Timer1.Start()
-            Dim until = Date.Now.AddSeconds(3)
-            While Date.Now < until
-                Application.DoEvents()
-            End While
+            Dialogs.Pump(3)
             Frm.Timer1.Stop()
             Assert.Equal({"Update Memberlist: Memberlist needs updating!", "Update: Updated successfull!" & vbLf}, d.Shown)
         End Using

@@ -27,6 +27,16 @@ Public Class Dialogs
         Next
     End Sub
 
+    ''' <summary>
+    ''' Lets the program's message loop run for a while, so its timers tick and boxes are answered.
+    ''' </summary>
+    Public Shared Sub Pump(ByVal dblSeconds As Double)
+        Dim until = Date.Now.AddSeconds(dblSeconds)
+        While Date.Now < until
+            Application.DoEvents()
+        End While
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Timer.Stop()
         Timer.Dispose()
