@@ -118,12 +118,13 @@ Public Class FrmLogo
     End Sub
 
     ''' <summary>
-    ''' Only band and mode are copied into Parameters on closing.
+    ''' Band and mode are copied into Parameters on closing, and Parameters, serial included, is stored.
     ''' </summary>
     Private Sub FrmLogo_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         Parameters.parMode = CboMode.Text
         Parameters.parBand = CboBand.Text
+        SubSaveParametersFromLogger()
 
     End Sub
 
@@ -1197,6 +1198,7 @@ errorExit:
         Cursor.Current = Cursors.WaitCursor
         Dim clsMembers As New ClsMembers
         clsMembers.SubReadMembers()
+        Members = Nothing : Members = New ClsAccesMembers : Members.SubReadMembers()
 
         MsgBox("Updated successfull!" & vbLf, MsgBoxStyle.Information, "Update")
 

@@ -99,16 +99,16 @@ Module BasNavy
             ' Lokin metatiedot
             With ClsStation
                 .lCallsign = Parameters.parCallsign
-                ' Stored addresses and operator lists put CrLf between lines. The E-Log keeps each
-                ' of them on one line, with commas in place of the line breaks.
-                .lAddress = Parameters.parAddress.Replace(vbCrLf, ",")
+                ' Stored addresses and operator lists put CrLf (LF alone under Mono) between lines. The
+                ' E-Log keeps each of them on one line, with commas in place of the line breaks.
+                .lAddress = Parameters.parAddress.Replace(vbCrLf, ",").Replace(vbLf, ",")
                 .lAssisted = ""
                 .lBand = ""
                 .lOperator = Parameters.parName
                 .lContest = "NAVAL"
                 .lName = Parameters.parName
                 .lDuplicates = ""
-                .lOperators = Parameters.parOperators.Replace(vbCrLf, ",")
+                .lOperators = Parameters.parOperators.Replace(vbCrLf, ",").Replace(vbLf, ",")
                 .lPower = ""
                 .lMode = ""
                 .lQSos = FcnTotalQsos()
@@ -2045,11 +2045,11 @@ Module BasNavy
                 tw.WriteLine("CALLSIGN:" & Parameters.parCallsign)
                 tw.WriteLine("NAME:" & Parameters.parName)
                 tw.WriteLine("MEMBER-NRO:" & Parameters.parMemberNro)
-                ' CrLf-separated lines become one comma list with the trailing comma trimmed,
+                ' CrLf- or LF-separated lines become one comma list with the trailing comma trimmed,
                 ' because a Cabrillo header value must fit on one line.
-                tw.WriteLine("ADDRESS:" & Parameters.parAddress.Replace(vbCrLf, ",").TrimEnd(","c))
+                tw.WriteLine("ADDRESS:" & Parameters.parAddress.Replace(vbCrLf, ",").Replace(vbLf, ",").TrimEnd(","c))
                 tw.WriteLine("EMAIL:" & Parameters.parEmail)
-                tw.WriteLine("OPERATORS:" & Parameters.parOperators.Replace(vbCrLf, ",").TrimEnd(","c))
+                tw.WriteLine("OPERATORS:" & Parameters.parOperators.Replace(vbCrLf, ",").Replace(vbLf, ",").TrimEnd(","c))
                 tw.WriteLine("CLASS-INFO:" & Parameters.parClass)
                 tw.WriteLine("CREATED-BY: Naval Logger")
 

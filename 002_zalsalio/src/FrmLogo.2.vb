@@ -473,6 +473,7 @@ Partial Public Class FrmLogo
 
                                     .Item(.Count).qDate = ConDate(ColLineData(3), ColLineData(4))
                                     .Item(.Count).qStation = ColLineData(5)
+                                    .Item(.Count).qLogKey = .lCallsign
                                     .Item(.Count).qSnd = ColLineData(6)
                                     .Item(.Count).qMessageOut = ColLineData(7)
                                     .Item(.Count).qCallsign = ColLineData(8)
@@ -594,6 +595,7 @@ Partial Public Class FrmLogo
 
         Dim member As New ClsMembers
         member.SubReadMembers()
+        Members = Nothing : Members = New ClsAccesMembers : Members.SubReadMembers()
 
         MsgBox("Updated successfull!" & vbLf, MsgBoxStyle.Information, "Update")
         Cursor.Current = Cursors.Default

@@ -301,7 +301,7 @@ Partial Public Class FrmLogo
             oSend.lCallsign = Parameters.parCallsign
 
             ' Line breaks in the address become commas so it travels as one line.
-            oSend.lAddress = Parameters.parAddress.Replace(vbNewLine, ",")
+            oSend.lAddress = Parameters.parAddress.Replace(vbNewLine, ",").Replace(vbLf, ",")
             oSend.lAssisted = ""
             oSend.lBand = ""
             oSend.lClass = "D"

@@ -20,7 +20,7 @@ Partial Public Class FrmLogo
             InitializeComponent()
 
             ' Add any initialization after the InitializeComponent() call.
-            If Strings.Right(strAppFolder, 1) <> "\" Then strAppFolder = strAppFolder & "\" 'Directory check
+            If Strings.Right(strAppFolder, 1) <> "\" AndAlso Strings.Right(strAppFolder, 1) <> Path.DirectorySeparatorChar Then strAppFolder = strAppFolder & "\" 'Directory check
 
             strDatabase = "Naval Logger SWL.mdb"
             ' Set the log file and ini file name
@@ -120,12 +120,13 @@ Partial Public Class FrmLogo
     End Sub
 
     ''' <summary>
-    ''' Keeps the last band and mode in Parameters; SetParameters puts them back into the combos.
+    ''' Stores the last band and mode with Parameters; SetParameters puts them back into the combos.
     ''' </summary>
     Private Sub FrmLogo_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         Parameters.parMode = CboMode.Text
         Parameters.parBand = CboBand.Text
+        SubSaveParametersFromLogger()
 
     End Sub
 
@@ -751,8 +752,8 @@ Partial Public Class FrmLogo
                 writer.WriteLine("MEMBER-NRO:" & Parameters.parMemberNro)
                 writer.WriteLine("NAME:" & Parameters.parName)
                 ' Multi-line addresses are joined with commas and a trailing comma is dropped,
-                ' e.g. "Street 1" + CRLF + "Town" + CRLF becomes "Street 1,Town".
-                writer.WriteLine("ADDRESS:" & Parameters.parAddress.Replace(vbCrLf, ",").TrimEnd(","c))
+                ' e.g. "Street 1" + CRLF (or LF) + "Town" + CRLF becomes "Street 1,Town".
+                writer.WriteLine("ADDRESS:" & Parameters.parAddress.Replace(vbCrLf, ",").Replace(vbLf, ",").TrimEnd(","c))
                 writer.WriteLine("EMAIL:" & Parameters.parEmail)
                 writer.WriteLine("CLASS-INFO:D")
 

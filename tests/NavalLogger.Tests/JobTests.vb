@@ -148,10 +148,12 @@ Public Class JobTests
 
     <Fact>
     Public Sub L09_CabrilloLogIsWritten()
+        Frm.TextBox7.Text = "Testikatu 5" & vbLf & "00100 Helsinki"
         SaveStation("OH1AB", "MI123")
         LogQso("OH2XY", "MI12")
         ChooseFile(Frm.WriteCabrilloLogToolStripMenuItem, Folder & "out.cbr")
         Dim lines = File.ReadAllLines(Folder & "out.cbr")
+        Assert.Equal({"ADDRESS:Testikatu 5,00100 Helsinki"}, lines.Where(Function(l) l.Contains("Helsinki")))
         Assert.Equal({"START-OF-LOG: 3.0", "CALLSIGN:OH1AB", "MEMBER-NRO:MI123", "END-OF-LOG:"}, lines.Where(Function(l) l.StartsWith("START") OrElse l.StartsWith("CALLSIGN") OrElse l.StartsWith("MEMBER") OrElse l.StartsWith("END")))
         Assert.Equal({"QSO:80", "CW", Date.UtcNow.ToString("dd.MM.yyyy"), "OH1AB", "599", "001", "OH2XY", "599", "MI12"}, lines.Single(Function(l) l.StartsWith("QSO:")).Split(vbTab).Where(Function(f, i) i <> 3))
     End Sub
@@ -321,12 +323,19 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L24_CloseEndsTheProgram()
-        Frm.CboMode.Text = "SSB"
-        Frm.CloseToolStripMenuItem.PerformClick()
-        Application.DoEvents()
+    Public Sub L24_CloseEndsTheProgramAndARestartKeepsSerialBandAndMode()
+        SaveStation("OH1AB")
+        LogQso("OH2XY", "MI12", "40", "SSB")
+        Using d As New Dialogs()
+            Frm.CloseToolStripMenuItem.PerformClick()
+            Application.DoEvents()
+            Assert.Equal({"Ready: Parameters saved successfully."}, d.Shown)
+        End Using
         Assert.True(Frm.IsDisposed)
-        Assert.Equal("SSB", Parameters.parMode)
+        Parameters = New ClsParameters
+        Frm = New FrmLogo()
+        Frm.Timer1.Stop()
+        Assert.Equal({"002", "40", "SSB"}, {Frm.TextBox3.Text, Frm.CboBand.Text, Frm.CboMode.Text})
     End Sub
 
 End Class

@@ -51,6 +51,9 @@ Public Class ServerJobTests
         Frm.TextBox1.Text = "OH1AA"
         Assert.Equal({"FN101", "FN102"}, Frm.Label37.Text.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(r) r))
         Assert.Equal("Name found: Aarne", Frm.Label39.Text)
+        LogQso("OH1AA", "FN101")
+        SendLog(Frm.ContestLogToolStripMenuItem1)
+        Assert.Equal(1L, ServerValue("SELECT qConf FROM EQsos WHERE qCallsign='OH1AA'"))
     End Sub
 
     <Fact>

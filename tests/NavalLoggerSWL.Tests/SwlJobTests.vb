@@ -128,9 +128,10 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S07_WriteCabrilloAsksCallsignThenWritesFile()
+    Public Sub S07_WriteCabrilloAsksCallsignThenWritesFileThatReadsBackWithItsPoints()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "RN7")
+        LogQso("F5CCC", "MA77", "I2DDD", "012")
         Frm.TextBox4.Text = ""
         Assert.Equal({"Callsign Needed: Please enter your callsign to proceed."}, ChooseFile(Frm.WriteCabrilloLogToolStripMenuItem, Folder & "x.cbr"))
         Assert.Equal(1, Frm.TabControl1.SelectedIndex)
@@ -141,6 +142,9 @@ Public Class SwlJobTests
         Assert.Contains("CLASS-INFO:D", lines)
         Assert.Contains("QSO:80" & vbTab & "CW" & vbTab & "05.12.2026" & vbTab & "1001" & vbTab & "OH1AA" & vbTab & "599" & vbTab & "MI12" & vbTab & "OH3BB" & vbTab & "599" & vbTab & "RN7", lines)
         Assert.Equal("END-OF-LOG:", lines.Last())
+        ChooseFile(Frm.OpenNewCabrilloLogToolStripMenuItem, Folder & "oh2swl.cbr")
+        Assert.Equal(1, Count("qCallsign1='OH1AA' AND qPoints=10"))
+        Assert.Equal(1, Count("qCallsign1='F5CCC' AND qPoints=10"))
     End Sub
 
     <Fact>
@@ -176,6 +180,8 @@ Public Class SwlJobTests
         End Using
         Assert.Equal(0, Count("1=1"))
         Assert.Equal(2, Backups().Length)
+        Assert.Equal({"Fail: You can't restore the database over itself."}, ChooseFile(Frm.RestoreBackupToolStripMenuItem, Folder & "Naval Logger SWL.mdb"))
+        Assert.True(File.Exists(Folder & "Naval Logger SWL.mdb"))
         Dim filter As String = ""
         Assert.Equal({"Ready: Database restored succesfully."}, ChooseFile(Frm.RestoreBackupToolStripMenuItem, backup, filter))
         Assert.Equal("Access-databases (*.mdb)|*.mdb", filter)
@@ -246,8 +252,14 @@ Public Class SwlJobTests
         Dim strHelp = "xdg-open https://www.swl-logger.example/navalloggerswlinstructions.htm"
         Assert.Equal(strHelp, Opened(strHelp))
         Frm.CboBand.Text = "20"
-        Frm.Close()
-        Assert.Equal("20", Parameters.parBand)
+        Frm.CboMode.Text = "SSB"
+        Using d As New Dialogs()
+            Frm.Close()
+            Assert.Equal({"Ready: Parameters saved successfully."}, d.Shown)
+        End Using
+        Parameters = New ClsParameters
+        Start()
+        Assert.Equal({"20", "SSB"}, {Frm.CboBand.Text, Frm.CboMode.Text})
     End Sub
 
 End Class
