@@ -379,8 +379,8 @@ Public Class FrmLogo
     End Function
 
     Private Sub SubSaveQso()
-        ' The date is built into the SQL as the text form of a Date value. The trace line below
-        ' records that text.
+        ' The date goes into the SQL in SQLPvm's year-first form, whatever the regional settings.
+        ' The trace line below records the Date's own text.
         Dim UTCTime As Date = CDate(FcnUTC(DateTimePicker1.Value))
         Dim strMode As String = CboMode.Text
         Dim strSnd As String = CboSent.Text
@@ -394,13 +394,13 @@ Public Class FrmLogo
         ' goes into the SQL unquoted, so CboBand must hold a number; its KeyPress blocks typing,
         ' leaving only the listed bands.
         If lngEditMode > 0 Then
-            sqlcommand = "update qsos set qDate='" & UTCTime & "',qCallsign='" & FcnSqlText(TextBox1.Text) &
+            sqlcommand = "update qsos set qDate='" & SQLPvm(UTCTime) & "',qCallsign='" & FcnSqlText(TextBox1.Text) &
                 "',qLogKey='" & FcnSqlText(TextBox4.Text) & "',qBand=" & strBand & ",qMode='" & FcnSqlText(strMode) &
                 "',qSent='" & FcnSqlText(strSnd) & "',qMsgOut='" & FcnSqlText(TextBox3.Text) & "',qReceived='" & FcnSqlText(strRec) &
                 "',qMsgIn='" & FcnSqlText(TextBox2.Text) & "',qPoints=" & intPoints & " WHERE id=" & lngEditMode
         Else
             sqlcommand = "INSERT INTO qsos (qDate,qCallsign,qLogKey,qBand,qMode,qSent,qMsgOut,qReceived,qMsgIn,qPoints) VALUES ('" &
-                UTCTime & "','" & FcnSqlText(TextBox1.Text) & "','" & FcnSqlText(TextBox4.Text) & "'," & strBand & ",'" & FcnSqlText(strMode) &
+                SQLPvm(UTCTime) & "','" & FcnSqlText(TextBox1.Text) & "','" & FcnSqlText(TextBox4.Text) & "'," & strBand & ",'" & FcnSqlText(strMode) &
                 "','" & FcnSqlText(strSnd) & "','" & FcnSqlText(TextBox3.Text) & "','" & FcnSqlText(strRec) & "','" & FcnSqlText(TextBox2.Text) &
                 "'," & intPoints & ")"
         End If
@@ -421,23 +421,25 @@ Public Class FrmLogo
             If lngEditMode = 0 Then Parameters.parLatestMsgOut = Val(TextBox3.Text)
 
             SubRefreshAll()
+            ' Edit mode ends only with a save that went through; after a failure the row stays in
+            ' edit, so saving the corrected fields updates it.
+            lngEditMode = 0
         Catch ex As Exception
 
-            ' This error number is shown as a duplicate QSO and is not passed to LogError. The
-            ' jump goes straight to the label, and Finally still runs.
+            LogError(Err, "SQL = " & sqlcommand)
+            ' This error number is shown as a duplicate QSO. The jump goes straight to the label,
+            ' and Finally still runs.
             If Err.Number = -2147467259 Then
                 MsgBox("Dublicate QSO", MsgBoxStyle.Critical, "Dupe")
                 GoTo errorExit
             End If
 
-            LogError(Err, "SQL = " & sqlcommand)
             MsgBox("Error in saving QSO" & Err.Number, MsgBoxStyle.Exclamation, "Error")
 errorExit:
         Finally
 
-            ' Runs on success and failure alike. Edit mode always ends, and Real Time is reset to
-            ' whether the contest is running now.
-            lngEditMode = 0
+            ' Runs on success and failure alike: Real Time is reset to whether the contest is
+            ' running now.
             If FcnCheckContestTime() Then
                 ChkRealTime.Checked = True
             Else
@@ -1132,21 +1134,18 @@ errorExit:
             Dim currentDatabaseFilePath As String = strAppFolder & strDatabase
 
 
-            ' Plain string comparison of the two paths.
-            If selectedBackupFilePath = currentDatabaseFilePath Then
+            ' The full paths are compared without regard to case, as Windows names files.
+            If String.Equals(Path.GetFullPath(selectedBackupFilePath), Path.GetFullPath(currentDatabaseFilePath), StringComparison.OrdinalIgnoreCase) Then
                 MessageBox.Show("You can't restore the database over itself.", "Fail")
                 Return
             End If
 
-            ' Poistetaan nykyinen tietokantatiedosto
             Try
-                If File.Exists(currentDatabaseFilePath) Then
-                    File.Delete(currentDatabaseFilePath)
-                End If
-
-                ' File.Move takes the backup file away from where it was chosen, leaving it only
-                ' as the live database.
-                File.Move(selectedBackupFilePath, currentDatabaseFilePath)
+                ' The backup is copied over the database file, so the database stays as it was
+                ' if the copy fails; then the backup is taken away from where it was chosen,
+                ' leaving it only as the live database.
+                File.Copy(selectedBackupFilePath, currentDatabaseFilePath, True)
+                File.Delete(selectedBackupFilePath)
 
                 SubRefreshAll()
                 MessageBox.Show("Database restored succesfully.", "Ready")
@@ -1220,8 +1219,9 @@ errorExit:
 
             If selectedRowIndex < 0 Then Exit Sub
 
-            ' The hidden Id column is the qsos primary key that edit and delete use.
-            lngEditMode = selectedRow.Cells("Id").Value
+            ' The hidden Id column is the qsos primary key that edit and delete use. Only the right
+            ' button (delete) takes it; a left click leaves edit mode as it was.
+            If e.Button = System.Windows.Forms.MouseButtons.Right Then lngEditMode = selectedRow.Cells("Id").Value
             If lngEditMode > 0 Then
                 Select Case e.Button
                     Case System.Windows.Forms.MouseButtons.Right
@@ -1266,6 +1266,8 @@ errorExit:
     ''' </summary>
     Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
 
+        ' A double-click on the column header gives row index -1.
+        If e.RowIndex < 0 Then Exit Sub
         ' Käyttäjä valitsi rivin, tietojen noutaminen
         Dim selectedRow As DataGridViewRow = DataGridView1.Rows(e.RowIndex)
 

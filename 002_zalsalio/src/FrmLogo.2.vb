@@ -508,6 +508,7 @@ Partial Public Class FrmLogo
             Dim currentMethod As String = MethodBase.GetCurrentMethod().Name
 
             LogError(Err, "Error in metod " & currentMethod & ": " & ex.Message)
+            MsgBox(ex.Message)
 
         Finally
             Cursor.Current = Cursors.Default
@@ -529,19 +530,17 @@ Partial Public Class FrmLogo
 
             Dim strCurrentDbPath As String = strAppFolder & strDatabase
 
-            If strSelectedBackupPath = strCurrentDbPath Then
+            ' The full paths are compared without regard to case, as Windows names files.
+            If String.Equals(Path.GetFullPath(strSelectedBackupPath), Path.GetFullPath(strCurrentDbPath), StringComparison.OrdinalIgnoreCase) Then
                 MessageBox.Show("You can't restore the database over itself.", "Fail")
                 Return
             End If
 
             Try
-                ' The current file is deleted before the move. Without the check above, deleting
-                ' it would remove the only copy of the source.
-                If File.Exists(strCurrentDbPath) Then File.Delete(strCurrentDbPath)
-                ' File.Move takes the backup away from its folder instead of copying it. If the
-                ' move fails after the delete, the catch only reports it and no file remains at
-                ' strCurrentDbPath.
-                File.Move(strSelectedBackupPath, strCurrentDbPath)
+                ' The backup is copied over the current file, which stays as it was if the copy
+                ' fails; then the backup is taken away from its folder, as a move would.
+                File.Copy(strSelectedBackupPath, strCurrentDbPath, True)
+                File.Delete(strSelectedBackupPath)
 
                 SubRefreshAll()
 
@@ -616,8 +615,9 @@ Partial Public Class FrmLogo
             If selectedRowIndex < 0 Then Exit Sub
 
             ' lngEditMode holds the Id of the row being edited; Button3 resets it to 0 for a new
-            ' entry.
-            lngEditMode = CLng(selectedCellRow.Cells("Id").Value)
+            ' entry. Only the right button (delete) takes the clicked row's Id; a left click leaves
+            ' edit mode as it was.
+            If e.Button = MouseButtons.Right Then lngEditMode = CLng(selectedCellRow.Cells("Id").Value)
 
             ' Rows without a positive Id are ignored for both delete and edit.
             If lngEditMode <= 0 Then Exit Sub
@@ -656,6 +656,8 @@ Partial Public Class FrmLogo
     End Sub
 
     Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
+        ' A double-click on the column header gives row index -1.
+        If e.RowIndex < 0 Then Exit Sub
         Dim selectedCellRow = DataGridView1.Rows(e.RowIndex)
 
         lngEditMode = CLng(selectedCellRow.Cells("Id").Value)

@@ -71,7 +71,7 @@ Partial Public Class FrmLogo
         If blnStay Then Return
         If str2stRef <> "" Then
             TextBox3.Text = str2stRef
-            str1stRef = ""
+            str2stRef = ""
         End If
         ' Focus moves on only when a callsign has been entered. An empty field keeps the cursor in
         ' place.
@@ -294,6 +294,7 @@ Partial Public Class FrmLogo
 
     Sub SendOwnLogX(Optional CheckLog As Integer = 0)
         Dim oSend As New ClsStation
+        Dim BD As IDbConnection = Nothing
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -350,7 +351,7 @@ Partial Public Class FrmLogo
             oSend.lPoints = CountOnePointQsos() + (10 * CountTenPointQsos())
             oSend.lMultiplayers = FcnCountSWLMultiplayers()
 
-            Dim BD = CreateConnection(strConnectCommand)
+            BD = CreateConnection(strConnectCommand)
             BD.Open()
             ' Ordering by qDate makes iQso number the QSOs in time order, starting at 1. Each item
             ' must be added before Item(iQso) can be filled.
@@ -401,6 +402,8 @@ Partial Public Class FrmLogo
             MsgBox(strMsg, MsgBoxStyle.Exclamation, "Sending E-Log")
         Finally
 
+            ' Closing the connection also ends its reader when a read failed.
+            If BD IsNot Nothing Then BD.Close()
             Cursor.Current = Cursors.Default
 
         End Try

@@ -326,11 +326,12 @@ Partial Public Class FrmLogo
         ' points.
         If Trim(TextBox2.Text) = "" Or TextBox3.Text = "" Then iPoints = 0
 
+        ' The date goes into the SQL in SQLPvm's year-first form, whatever the regional settings.
         LogTrace("UTC format " & utcDateTime)
 
         If lngEditMode > 0 Then
             strSQL = ("update qsos set " &
-                        "qDate='" & utcDateTime &
+                        "qDate='" & SQLPvm(utcDateTime) &
                         "',qLogKey='" & FcnSqlText(TextBox4.Text) &
                         "',qCallsign1='" & FcnSqlText(TextBox1.Text) &
                         "',qCallsign2='" & FcnSqlText(TextBox10.Text) &
@@ -356,7 +357,7 @@ Partial Public Class FrmLogo
                        "qMsg2," &
                        "qPoints" &
                        ") VALUES (" &
-                       "'" & utcDateTime & "'," &
+                       "'" & SQLPvm(utcDateTime) & "'," &
                        "'" & FcnSqlText(TextBox4.Text) & "'," &
                        "'" & FcnSqlText(TextBox1.Text) & "'," &
                        "'" & FcnSqlText(TextBox10.Text) & "'," &
@@ -381,19 +382,20 @@ Partial Public Class FrmLogo
                 LogTrace("Insert Qso " & strSQL)
             End If
 
-            ' Fields are cleared only after a successful save; on failure the entry stays on
-            ' screen for correction.
+            ' Fields are cleared and edit mode ends only after a successful save; on failure the
+            ' entry stays on screen, still in edit, for correction.
             SubRefreshAll()
+            lngEditMode = 0
 
         Catch ex As Exception
             Dim lngErrornumero As Integer = Err().Number
 
             Select Case (lngErrornumero)
                 ' -2147467259 is 0x80004005. A save failing with this number is shown as a
-                ' duplicate and is not written to the error log; any other failure is logged with
-                ' the full SQL.
+                ' duplicate; every failure is logged with the full SQL.
                 Case -2147467259
 
+                    LogError(Err(), "SQL = " & strSQL)
                     MsgBox("Dublicate QSO", vbCritical, "Dupe")
 
                 Case Else
@@ -405,9 +407,7 @@ Partial Public Class FrmLogo
 
 
         Finally
-            ' Runs whether the save succeeded or failed, so the next save is always an insert
-            ' unless an edit is started again.
-            lngEditMode = 0
+            ' Runs whether the save succeeded or failed.
             If FcnCheckContestTime() Then
                 ChkRealTime.Checked = True
             Else
@@ -716,7 +716,8 @@ Partial Public Class FrmLogo
 
     ''' <summary>
     ''' Writes the header from Parameters, one QSO line per stored contact, then END-OF-LOG. Errors
-    ''' are written to the console and error log only, and the connection is closed in every case.
+    ''' are written to the console and error log and shown, and the connection is closed in every
+    ''' case.
     ''' </summary>
     Public Sub WriteQSOToTextFile2(ByVal filePath As String)
 
@@ -803,6 +804,7 @@ Partial Public Class FrmLogo
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             Console.WriteLine("Error in metod " & methodName & ": " & ex.Message)
             LogError(Err(), "Error in metod " & methodName & ": " & ex.Message)
+            MsgBox(ex.Message)
 
         Finally
             cn.Close()

@@ -102,6 +102,11 @@ Public Class JobTests
         End Using
         Assert.Equal(2, FcnTotalQsos())
         Assert.Equal(1, Count("qCallsign='OH2XY' AND qMsgIn='006' AND qPoints=1"))
+        ' A left click on a row starts no edit.
+        ClickRow(0, MouseButtons.Left)
+        LogQso("OH4A", "007")
+        Assert.Equal(1, Count("qCallsign='OH3ZZ'"))
+        Assert.Equal(3, FcnTotalQsos())
     End Sub
 
     <Fact>
@@ -218,6 +223,8 @@ Public Class JobTests
             Frm.CreateBackupToolStripMenuItem.PerformClick()
         End Using
         LogQso("OH3ZZ", "005")
+        Assert.Equal({"Fail: You can't restore the database over itself."}, ChooseFile(Frm.RestoreBackupToolStripMenuItem, Folder & "./Naval Logger.mdb"))
+        Assert.Equal(2, FcnTotalQsos())
         Dim shown = ChooseFile(Frm.RestoreBackupToolStripMenuItem, Backups().Single())
         Assert.Equal("Ready: Database restored succesfully.", shown.Last())
         Assert.Equal({"OH2XY"}, GridCalls())

@@ -89,6 +89,10 @@ Public Class SwlJobTests
         Assert.Single(Backups())
         Assert.Equal({"OH5DD"}, GridColumn("Station 1"))
         Assert.Equal("1", Frm.Label23.Text)
+        ' A left click on a row starts no edit.
+        Raise(Frm.DataGridView1, "OnCellMouseUp", New DataGridViewCellMouseEventArgs(4, 0, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+        LogQso("OH7GG", "789", "OH8HH", "012")
+        Assert.Equal({"OH7GG", "OH5DD"}, GridColumn("Station 1"))
     End Sub
 
     <Fact>
@@ -162,6 +166,8 @@ Public Class SwlJobTests
         Assert.Equal(New Date(2026, 12, 14, 11, 10, 0), FcnGetValue(Of Date)("SELECT qDate FROM qsos WHERE qCallsign1='G3XY'"))
         Assert.Equal({"OH9IMP", "YO44", "Imp Orter", "imp@example.com"}, {Frm.TextBox4.Text, Frm.TextBox5.Text, Frm.TextBox6.Text, Frm.TextBox9.Text})
         Assert.Equal({"G3XY", "DL1AB"}, GridColumn("Station 1"))
+        File.WriteAllLines(Folder & "short.cbr", {"CALLSIGN:OH9IMP", "QSO: 20 CW 2026-12-14 1110 G3XY 599"})
+        Assert.Single(ChooseFile(Frm.OpenNewCabrilloLogToolStripMenuItem, Folder & "short.cbr"))
     End Sub
 
     <Fact>
@@ -180,7 +186,9 @@ Public Class SwlJobTests
         End Using
         Assert.Equal(0, Count("1=1"))
         Assert.Equal(2, Backups().Length)
-        Assert.Equal({"Fail: You can't restore the database over itself."}, ChooseFile(Frm.RestoreBackupToolStripMenuItem, Folder & "Naval Logger SWL.mdb"))
+        For Each strLive In {"Naval Logger SWL.mdb", "./Naval Logger SWL.mdb"}
+            Assert.Equal({"Fail: You can't restore the database over itself."}, ChooseFile(Frm.RestoreBackupToolStripMenuItem, Folder & strLive))
+        Next
         Assert.True(File.Exists(Folder & "Naval Logger SWL.mdb"))
         Dim filter As String = ""
         Assert.Equal({"Ready: Database restored succesfully."}, ChooseFile(Frm.RestoreBackupToolStripMenuItem, backup, filter))
