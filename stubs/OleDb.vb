@@ -370,7 +370,8 @@ Namespace Global.System.Data.OleDb
         Private Function Sqlite(ByVal strSql As String, Optional ByVal blnParameters As Boolean = False) As SqliteCommand
             If cnn Is Nothing OrElse cnn.Db Is Nothing Then Throw New InvalidOperationException("ExecuteReader requires an open and available Connection.")
             Dim cmd As New SqliteCommand(strSql, cnn.Db)
-            If tx IsNot Nothing Then cmd.Transaction = tx.Tx
+            ' A committed or rolled-back transaction no longer holds the command, as with Jet.
+            If tx IsNot Nothing AndAlso tx.Tx.Connection IsNot Nothing Then cmd.Transaction = tx.Tx
             If blnParameters Then
                 For i = 0 To colParameters.Count - 1
                     cmd.Parameters.Add(New SqliteParameter("@p" & i, colParameters.Items(i).Value))
