@@ -48,6 +48,18 @@ Public Class ClsStation
         Return regex.IsMatch(email)
     End Function
 
+    ''' <summary>
+    ''' Adds value to the command as its next parameter and returns the parameter's name, which
+    ''' takes the value's place in the SQL text. Nothing goes in as "", as the quoted text had it.
+    ''' </summary>
+    Private Shared Function Par(ByVal command As IDbCommand, ByVal value As Object) As String
+        Dim parameter As IDbDataParameter = command.CreateParameter()
+        parameter.ParameterName = "@p" & command.Parameters.Count
+        parameter.Value = If(value, "")
+        command.Parameters.Add(parameter)
+        Return parameter.ParameterName
+    End Function
+
     Private mCol As Collection = New Collection
     Public Function Add(ByVal Key As Long) As ClsQso
         Dim objNewMember As ClsQso
@@ -80,6 +92,7 @@ Public Class ClsStation
     Public Sub SubSaveLog()
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim a As Integer, aho As String = "", aDupes As Integer = 0
+        Dim database As IDbConnection = Nothing
         Try
             Dim memail As New ClsStationEMail
             memail.callsign = lCallsign
@@ -88,7 +101,7 @@ Public Class ClsStation
             memail.SubSaveEmail()
             memail = Nothing
 
-            Dim database As IDbConnection = BasDataTools.CreateConnection(strConnectCommand)
+            database = BasDataTools.CreateConnection(strConnectCommand)
             database.Open()
 
             Dim command0 As IDbCommand = database.CreateCommand()
@@ -97,12 +110,14 @@ Public Class ClsStation
 
             lAddress = lAddress.TrimEnd(","c)
 
-            command0.CommandText = "delete from logs where lCallsign='" & lCallsign & "'"
+            command0.CommandText = "delete from logs where lCallsign=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
-            command0.CommandText = "delete from qsos where qLogKey='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from qsos where qLogKey=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
+            command0.Parameters.Clear()
             aho = "insert into Logs (" & _
             "lContest," & _
             "lCallsign," & _
@@ -132,39 +147,41 @@ Public Class ClsStation
             "lCheckLog" & _
             ") Values ("
 
-            aho = aho & "'" & lContest & "',"
-            aho = aho & "'" & lCallsign & "',"
-            aho = aho & "'" & lOperator & "',"
-            aho = aho & "'" & lBand & "',"
-            aho = aho & "'" & lMode & "',"
-            aho = aho & "'" & lPower & "',"
-            aho = aho & "'" & lClass & "',"
-            aho = aho & "'" & lAssisted & "',"
-            aho = aho & "'" & lOperators & "',"
-            aho = aho & "'" & lDuplicates & "',"
-            aho = aho & "'" & lName & "',"
-            aho = aho & "'" & Cle(lAddress) & "',"
-            aho = aho & "'" & lEmail & "',"
-            aho = aho & "'" & lFilename & "',"
+            aho = aho & Par(command0, lContest) & ","
+            aho = aho & Par(command0, lCallsign) & ","
+            aho = aho & Par(command0, lOperator) & ","
+            aho = aho & Par(command0, lBand) & ","
+            aho = aho & Par(command0, lMode) & ","
+            aho = aho & Par(command0, lPower) & ","
+            aho = aho & Par(command0, lClass) & ","
+            aho = aho & Par(command0, lAssisted) & ","
+            aho = aho & Par(command0, lOperators) & ","
+            aho = aho & Par(command0, lDuplicates) & ","
+            aho = aho & Par(command0, lName) & ","
+            aho = aho & Par(command0, Trim(lAddress)) & ","
+            aho = aho & Par(command0, lEmail) & ","
+            aho = aho & Par(command0, lFilename) & ","
             aho = aho & Count & ",0,"
             aho = aho & lEl & ","
             aho = aho & lMultiplayers & ","
             aho = aho & lPoints & ","
-            aho = aho & "'" & lOpBand & "',"
-            aho = aho & "'" & lOpMode & "',"
-            aho = aho & "'" & lMember & "',"
+            aho = aho & Par(command0, lOpBand) & ","
+            aho = aho & Par(command0, lOpMode) & ","
+            aho = aho & Par(command0, lMember) & ","
             aho = aho & l1points & ","
             aho = aho & l10points & ","
-            aho = aho & "'" & lReference & "',"
+            aho = aho & Par(command0, lReference) & ","
             aho = aho & lCheckLog & ")"
 
             command0.CommandText = aho
             command0.ExecuteNonQuery()
 
+            ' The QSO date stays VB's text of it, as Jet reads a time alone (no date) as its day zero.
             For a = 1 To Count
 
                 Try
 
+                    command0.Parameters.Clear()
                     aho = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -181,19 +198,20 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & CDate(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & UCase(Me(a).qMessageIn) & "','" & UCase(Me(a).qMessageOut) & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & ",'" & Me(a).QInf & "','" & lCallsign & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
 
                 Catch ex As Exception
                     aDupes += 1
+                    command0.Parameters.Clear()
                     aho = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -210,13 +228,13 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & CDate(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & Me(a).qMessageIn & "','" & Me(a).qMessageOut & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & aDupes & ",0,0,'Dupe','" & lCallsign & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & aDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
@@ -226,36 +244,46 @@ Public Class ClsStation
             transaction.Commit()
 
 
-            Dim p As Integer = BasDataTools.FcnGetValue(Of Integer)("Select Sum(qpoint) from qsos where qLogkey='" & lCallsign & "'")
+            command0.Parameters.Clear()
+            command0.CommandText = "Select Sum(qpoint) from qsos where qLogkey=" & Par(command0, lCallsign)
+            Dim p As Integer = Val(command0.ExecuteScalar() & "")
             Dim m As Integer
             If lClass <> "D" Then
-                Dim strSQLLevel As String = "Select Count(*) FROM (Select DISTINCT qCallsign FROM Qsos WHERE qPoint = 10 And qLogkey = '" & lCallsign & "')"
-                m = BasDataTools.GetRowCount(strSQLLevel)
+                command0.Parameters.Clear()
+                Dim strSQLLevel As String = "Select Count(*) FROM (Select DISTINCT qCallsign FROM Qsos WHERE qPoint = 10 And qLogkey = " & Par(command0, lCallsign) & ")"
+                command0.CommandText = strSQLLevel
+                m = command0.ExecuteScalar()
             Else
                 m = FcnMultiPlayersSWL(lCallsign)
             End If
 
             Dim strBuilder As New StringBuilder()
-            Dim reader As IDataReader = BasDataTools.ExecuteReader("Select qCallsign,qUtc from Qsos Where qDupe>0 and qLogkey='" & lCallsign & "' order by Id", database)
+            command0.Parameters.Clear()
+            command0.CommandText = "Select qCallsign,qUtc from Qsos Where qDupe>0 and qLogkey=" & Par(command0, lCallsign) & " order by Id"
+            Dim reader As IDataReader = command0.ExecuteReader()
             Dim strCallsign, strUtc As String
             Do While reader.Read()
                 strCallsign = BasDataTools.GetValueOrDefault(Of String)(reader, "qCallsign")
                 strUtc = BasDataTools.GetValueOrDefault(Of String)(reader, "qUtc")
                 strBuilder.Append(strCallsign & " " & strUtc & " ")
             Loop
+            reader.Close()
             Dim mDupe As String = strBuilder.ToString.Trim
             Dim ScoreTotal As Long = Math.Max(m, 1) * p
 
+            command0.Parameters.Clear()
             aho = "UPDATE logs SET lMultiplayers=" & m & ", " & "lPoints=" & p & ", " & "lScoretotal=" & ScoreTotal & ", " & _
-                  "lQsos=" & Count & ", " & "lDuplicates='" & CStr(mDupe) & "' " & _
-                  "WHERE lCallsign='" & lCallsign & "'"
+                  "lQsos=" & Count & ", " & "lDuplicates=" & Par(command0, CStr(mDupe)) & " " & _
+                  "WHERE lCallsign=" & Par(command0, lCallsign)
             command0.CommandText = aho
             command0.ExecuteNonQuery()
 
 
             If lClass <> "D" Then
 
-                Dim iband As Integer = BasDataTools.GetRowCountWithConnection(database, "Select Count(qBand) from Qsos Where qStation='" & lCallsign & "' Group by qBand")
+                command0.Parameters.Clear()
+                command0.CommandText = "Select Count(*) FROM (Select DISTINCT qBand FROM Qsos Where qStation=" & Par(command0, lCallsign) & ")"
+                Dim iband As Integer = command0.ExecuteScalar()
                 If iband = 1 Then
                     lOpBand = "Single Band"
                 Else
@@ -264,7 +292,9 @@ Public Class ClsStation
                 End If
 
                 Dim aOut As String = ""
-                aOut = QMes(BasDataTools.GetDataRowWithSQLWithConnection(database, "Select qMessageOut from Qsos Where qStation='" & lCallsign & "' Group by qMessageOut"))
+                command0.Parameters.Clear()
+                command0.CommandText = "Select qMessageOut from Qsos Where qStation=" & Par(command0, lCallsign) & " Group by qMessageOut"
+                aOut = QMes(command0.ExecuteScalar() & "")
                 If BasNavy.FcnMemberMessage(aOut) Then
                     lMember = "Naval Station"
                 Else
@@ -273,7 +303,7 @@ Public Class ClsStation
                 End If
                 Dim bMultiOP As Boolean = False
                 Dim astr() As String = Trim(lOperators).Split(CChar(" "))
-                If UBound(astr) > 1 Then
+                If UBound(astr) > 0 Then
                     bMultiOP = True
 
                 End If
@@ -281,11 +311,15 @@ Public Class ClsStation
                     bMultiOP = True
                 End If
 
-                Dim memode As Integer = BasDataTools.GetRowCountWithConnection(database, "Select qMode from Qsos Where qLogkey='" & lCallsign & "' Group by qMode")
+                command0.Parameters.Clear()
+                command0.CommandText = "Select Count(*) FROM (Select DISTINCT qMode FROM Qsos Where qLogkey=" & Par(command0, lCallsign) & ")"
+                Dim memode As Integer = command0.ExecuteScalar()
                 If memode > 1 Then
                     lOpMode = "Mixed"
                 Else
-                    lOpMode = BasDataTools.GetDataRowWithSQLWithConnection(database, "Select qMode from Qsos Where qLogkey='" & lCallsign & "' Group by qMode")
+                    command0.Parameters.Clear()
+                    command0.CommandText = "Select qMode from Qsos Where qLogkey=" & Par(command0, lCallsign) & " Group by qMode"
+                    lOpMode = command0.ExecuteScalar() & ""
                 End If
 
                 If lMember = "Naval Station" And lOpMode = "Mixed" Then lClass = "A"
@@ -296,7 +330,8 @@ Public Class ClsStation
 
                 If BasNavy.IsClubCall(lCallsign) Then lClass = "E"
 
-                aho = "Update logs set lMember='" & lMember & "',lOpMode='" & lOpMode & "',lOpBand='" & lOpBand & "',lClass='" & lClass & "' where lCallsign='" & lCallsign & "'"
+                command0.Parameters.Clear()
+                aho = "Update logs set lMember=" & Par(command0, lMember) & ",lOpMode=" & Par(command0, lOpMode) & ",lOpBand=" & Par(command0, lOpBand) & ",lClass=" & Par(command0, lClass) & " where lCallsign=" & Par(command0, lCallsign)
 
                 command0.CommandText = aho
                 command0.ExecuteNonQuery()
@@ -327,8 +362,17 @@ Public Class ClsStation
                 Call BasNavy.SubMoveToFailedFolder(lFilename)
             End If
 
-            BasDataTools.UpdateWithSQL("delete from logs where lCallsign='" & lCallsign & "'", False)
-            BasDataTools.UpdateWithSQL("delete from qsos where qLogKey='" & lCallsign & "'", False)
+            ' Closing the connection rolls back its open transaction and frees its locks, so the
+            ' deletes below can run.
+            If database IsNot Nothing Then database.Close()
+            Using cleanup As IDbConnection = BasDataTools.CreateConnection(strConnectCommand), command1 As IDbCommand = cleanup.CreateCommand()
+                cleanup.Open()
+                command1.CommandText = "delete from logs where lCallsign=" & Par(command1, lCallsign)
+                command1.ExecuteNonQuery()
+                command1.Parameters.Clear()
+                command1.CommandText = "delete from qsos where qLogKey=" & Par(command1, lCallsign)
+                command1.ExecuteNonQuery()
+            End Using
 
         Finally
             Windows.Forms.Cursor.Current = Cursors.Default
@@ -341,6 +385,7 @@ Public Class ClsStation
         Dim a As Integer
         Dim aho As String
         Dim aDupes As Integer = 0
+        Dim database As IDbConnection = Nothing
         Try
             Dim memail As New ClsStationEMail
             memail.callsign = lCallsign
@@ -353,19 +398,21 @@ Public Class ClsStation
             lClass = "D"
             lAddress = lAddress.TrimEnd(","c)
 
-            Dim database As IDbConnection = BasDataTools.CreateConnection(strConnectCommand)
+            database = BasDataTools.CreateConnection(strConnectCommand)
             database.Open()
 
             Dim command0 As IDbCommand = database.CreateCommand()
             Dim transaction As IDbTransaction = database.BeginTransaction()
             command0.Transaction = transaction
 
-            command0.CommandText = "delete from logs where lCallsign='" & lCallsign & "'"
+            command0.CommandText = "delete from logs where lCallsign=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
-            command0.CommandText = "delete from qsos where qLogKey='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from qsos where qLogKey=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
+            command0.Parameters.Clear()
             aho = "insert into Logs (" & _
                     "lContest," & _
                     "lCallsign," & _
@@ -395,39 +442,41 @@ Public Class ClsStation
                     "lCheckLog" & _
                     ") Values ("
 
-            aho = aho & "'" & lContest & "',"
-            aho = aho & "'" & lCallsign & "',"
-            aho = aho & "'" & lOperator & "',"
-            aho = aho & "'" & lBand & "',"
-            aho = aho & "'" & lMode & "',"
-            aho = aho & "'" & lPower & "',"
-            aho = aho & "'" & lClass & "',"
-            aho = aho & "'" & lAssisted & "',"
-            aho = aho & "'" & lOperators & "',"
-            aho = aho & "'" & lDuplicates & "',"
-            aho = aho & "'" & lName & "',"
-            aho = aho & "'" & Cle(lAddress) & "',"
-            aho = aho & "'" & lEmail & "',"
-            aho = aho & "'" & lFilename & "',"
+            aho = aho & Par(command0, lContest) & ","
+            aho = aho & Par(command0, lCallsign) & ","
+            aho = aho & Par(command0, lOperator) & ","
+            aho = aho & Par(command0, lBand) & ","
+            aho = aho & Par(command0, lMode) & ","
+            aho = aho & Par(command0, lPower) & ","
+            aho = aho & Par(command0, lClass) & ","
+            aho = aho & Par(command0, lAssisted) & ","
+            aho = aho & Par(command0, lOperators) & ","
+            aho = aho & Par(command0, lDuplicates) & ","
+            aho = aho & Par(command0, lName) & ","
+            aho = aho & Par(command0, Trim(lAddress)) & ","
+            aho = aho & Par(command0, lEmail) & ","
+            aho = aho & Par(command0, lFilename) & ","
             aho = aho & Count & ",0,"
             aho = aho & lEl & ","
             aho = aho & lMultiplayers & ","
             aho = aho & lPoints & ","
-            aho = aho & "'" & lOpBand & "',"
-            aho = aho & "'" & lOpMode & "',"
-            aho = aho & "'" & lMember & "',"
+            aho = aho & Par(command0, lOpBand) & ","
+            aho = aho & Par(command0, lOpMode) & ","
+            aho = aho & Par(command0, lMember) & ","
             aho = aho & l1points & ","
             aho = aho & l10points & ","
-            aho = aho & "'" & lReference & "',"
+            aho = aho & Par(command0, lReference) & ","
             aho = aho & lCheckLog & ")"
 
             command0.CommandText = aho
             command0.ExecuteNonQuery()
 
+            ' The QSO date stays VB's text of it, as Jet reads a time alone (no date) as its day zero.
             For a = 1 To Count
 
                 Try
 
+                    command0.Parameters.Clear()
                     aho = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -444,19 +493,20 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & CDate(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & UCase(Me(a).qMessageIn) & "','" & UCase(Me(a).qMessageOut) & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & ",'" & Me(a).QInf & "','" & lCallsign & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
 
                 Catch ex As Exception
                     aDupes += 1
+                    command0.Parameters.Clear()
                     aho = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -473,13 +523,13 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & CDate(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & Me(a).qMessageIn & "','" & Me(a).qMessageOut & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & aDupes & ",0,0,'Dupe','" & lCallsign & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & aDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
@@ -507,8 +557,18 @@ Public Class ClsStation
             If lFilename <> "E-Log" Then
                 Call BasNavy.SubMoveToFailedFolder(lFilename)
             End If
-            BasDataTools.UpdateWithSQL("delete from logs where lCallsign='" & lCallsign & "'", False)
-            BasDataTools.UpdateWithSQL("delete from qsos where qLogKey='" & lCallsign & "'", False)
+
+            ' Closing the connection rolls back its open transaction and frees its locks, so the
+            ' deletes below can run.
+            If database IsNot Nothing Then database.Close()
+            Using cleanup As IDbConnection = BasDataTools.CreateConnection(strConnectCommand), command1 As IDbCommand = cleanup.CreateCommand()
+                cleanup.Open()
+                command1.CommandText = "delete from logs where lCallsign=" & Par(command1, lCallsign)
+                command1.ExecuteNonQuery()
+                command1.Parameters.Clear()
+                command1.CommandText = "delete from qsos where qLogKey=" & Par(command1, lCallsign)
+                command1.ExecuteNonQuery()
+            End Using
         Finally
             Windows.Forms.Cursor.Current = Cursors.Default
         End Try
@@ -525,12 +585,17 @@ Public Class ClsStation
             For a = 1 To Count
                 Try
 
-                    aho = "INSERT INTO qsos (qDate,qCallsign,qBand,qMode,qSent,qMsgOut,qReceived,qMsgIn,qPoints) " &
-                        "VALUES ('" & Me(a).qDate & "','" & Me(a).qCallsign & "'," & Me(a).qBand & ",'" & Me(a).qMode & "','" & Me(a).qSnd & "','" & Me(a).qMessageOut & "','" & Me(a).qRvd & "','" & Me(a).qMessageIn & "'," & Me(a).QPoint & ")"
-                    BasDataTools.UpdateWithSQL(aho, False)
+                    ' The QSO date stays VB's text of it, as Jet reads a time alone (no date) as its day zero.
+                    Using database As IDbConnection = BasDataTools.CreateConnection(strConnectCommand), command0 As IDbCommand = database.CreateCommand()
+                        aho = "INSERT INTO qsos (qDate,qCallsign,qBand,qMode,qSent,qMsgOut,qReceived,qMsgIn,qPoints) " &
+                            "VALUES ('" & Me(a).qDate & "'," & Par(command0, Me(a).qCallsign) & "," & Me(a).qBand & "," & Par(command0, Me(a).qMode) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qMessageOut) & "," & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qMessageIn) & "," & Me(a).QPoint & ")"
+                        command0.CommandText = aho
+                        database.Open()
+                        command0.ExecuteNonQuery()
+                    End Using
 
                 Catch ex As Exception
-
+                    BasLogTools.LogError(Err, $"Error in line {a}: {ex.Message}")
                 End Try
             Next
 
@@ -580,12 +645,14 @@ Public Class ClsStation
         database.Open()
         Try
 
-            command0.CommandText = "delete from Elogs where lCallsign='" & lCallsign & "'"
+            command0.CommandText = "delete from Elogs where lCallsign=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
-            command0.CommandText = "delete from Eqsos where qLogKey='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from Eqsos where qLogKey=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
+            command0.Parameters.Clear()
             aho = "insert into ELogs (" & _
             "lContest," & _
             "lCallsign," & _
@@ -615,30 +682,30 @@ Public Class ClsStation
             "lCheckLog" & _
             ") Values ("
 
-            aho = aho & "'" & lContest & "',"
-            aho = aho & "'" & lCallsign & "',"
-            aho = aho & "'" & lOperator & "',"
-            aho = aho & "'" & lBand & "',"
-            aho = aho & "'" & lMode & "',"
-            aho = aho & "'" & lPower & "',"
-            aho = aho & "'" & lClass & "',"
-            aho = aho & "'" & lAssisted & "',"
-            aho = aho & "'" & lOperators & "',"
-            aho = aho & "'" & lDuplicates & "',"
-            aho = aho & "'" & lName & "',"
-            aho = aho & "'" & Cle(lAddress) & "',"
-            aho = aho & "'" & lEmail & "',"
-            aho = aho & "'" & lFilename & "',"
+            aho = aho & Par(command0, lContest) & ","
+            aho = aho & Par(command0, lCallsign) & ","
+            aho = aho & Par(command0, lOperator) & ","
+            aho = aho & Par(command0, lBand) & ","
+            aho = aho & Par(command0, lMode) & ","
+            aho = aho & Par(command0, lPower) & ","
+            aho = aho & Par(command0, lClass) & ","
+            aho = aho & Par(command0, lAssisted) & ","
+            aho = aho & Par(command0, lOperators) & ","
+            aho = aho & Par(command0, lDuplicates) & ","
+            aho = aho & Par(command0, lName) & ","
+            aho = aho & Par(command0, Trim(lAddress)) & ","
+            aho = aho & Par(command0, lEmail) & ","
+            aho = aho & Par(command0, lFilename) & ","
             aho = aho & Count & ",0,"
             aho = aho & lEl & ","
             aho = aho & lMultiplayers & ","
             aho = aho & lPoints & ","
-            aho = aho & "'" & lOpBand & "',"
-            aho = aho & "'" & lOpMode & "',"
-            aho = aho & "'" & lMember & "',"
+            aho = aho & Par(command0, lOpBand) & ","
+            aho = aho & Par(command0, lOpMode) & ","
+            aho = aho & Par(command0, lMember) & ","
             aho = aho & l1points & ","
             aho = aho & l10points & ","
-            aho = aho & "'" & lReference & "',"
+            aho = aho & Par(command0, lReference) & ","
             aho = aho & lCheckLog & ")"
 
 
@@ -649,6 +716,7 @@ Public Class ClsStation
 
                 Try
 
+                    command0.Parameters.Clear()
                     aho = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -665,13 +733,13 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & SQLPvm(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & UCase(Me(a).qMessageIn) & "','" & UCase(Me(a).qMessageOut) & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & ",'" & Me(a).QInf & "','" & Me(a).qLogKey & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, Me(a).qLogKey) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
@@ -679,6 +747,7 @@ Public Class ClsStation
                 Catch ex As Exception
                     iDupes += 1
 
+                    command0.Parameters.Clear()
                     aho = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -695,13 +764,13 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & SQLPvm(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & Me(a).qMessageIn & "','" & Me(a).qMessageOut & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & iDupes & ",0,0,'Dupe','" & Me(a).qLogKey & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & iDupes & ",0,0,'Dupe'," & Par(command0, Me(a).qLogKey) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
@@ -710,15 +779,18 @@ Public Class ClsStation
             Next
 
         Catch ex As Exception
-            command0.CommandText = "delete from Elogs where lCallsign='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from Elogs where lCallsign=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
-            command0.CommandText = "delete from Eqsos where qLogKey='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from Eqsos where qLogKey=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
+            Throw
         Finally
             Windows.Forms.Cursor.Current = Cursors.Default
+            database.Close()
         End Try
-        database.Close()
 
 
     End Sub
@@ -732,12 +804,14 @@ Public Class ClsStation
         database.Open()
         Try
 
-            command0.CommandText = "delete from Elogs where lCallsign='" & lCallsign & "'"
+            command0.CommandText = "delete from Elogs where lCallsign=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
-            command0.CommandText = "delete from Eqsos where qLogKey='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from Eqsos where qLogKey=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
+            command0.Parameters.Clear()
             aho = "insert into ELogs (" & _
             "lContest," & _
             "lCallsign," & _
@@ -767,30 +841,30 @@ Public Class ClsStation
             "lCheckLog" & _
             ") Values ("
 
-            aho = aho & "'" & lContest & "',"
-            aho = aho & "'" & lCallsign & "',"
-            aho = aho & "'" & lOperator & "',"
-            aho = aho & "'" & lBand & "',"
-            aho = aho & "'" & lMode & "',"
-            aho = aho & "'" & lPower & "',"
-            aho = aho & "'" & lClass & "',"
-            aho = aho & "'" & lAssisted & "',"
-            aho = aho & "'" & lOperators & "',"
-            aho = aho & "'" & lDuplicates & "',"
-            aho = aho & "'" & lName & "',"
-            aho = aho & "'" & Cle(lAddress) & "',"
-            aho = aho & "'" & lEmail & "',"
-            aho = aho & "'" & lFilename & "',"
+            aho = aho & Par(command0, lContest) & ","
+            aho = aho & Par(command0, lCallsign) & ","
+            aho = aho & Par(command0, lOperator) & ","
+            aho = aho & Par(command0, lBand) & ","
+            aho = aho & Par(command0, lMode) & ","
+            aho = aho & Par(command0, lPower) & ","
+            aho = aho & Par(command0, lClass) & ","
+            aho = aho & Par(command0, lAssisted) & ","
+            aho = aho & Par(command0, lOperators) & ","
+            aho = aho & Par(command0, lDuplicates) & ","
+            aho = aho & Par(command0, lName) & ","
+            aho = aho & Par(command0, Trim(lAddress)) & ","
+            aho = aho & Par(command0, lEmail) & ","
+            aho = aho & Par(command0, lFilename) & ","
             aho = aho & Count & ",0,"
             aho = aho & lEl & ","
             aho = aho & lMultiplayers & ","
             aho = aho & lPoints & ","
-            aho = aho & "'" & lOpBand & "',"
-            aho = aho & "'" & lOpMode & "',"
-            aho = aho & "'" & lMember & "',"
+            aho = aho & Par(command0, lOpBand) & ","
+            aho = aho & Par(command0, lOpMode) & ","
+            aho = aho & Par(command0, lMember) & ","
             aho = aho & l1points & ","
             aho = aho & l10points & ","
-            aho = aho & "'" & lReference & "',"
+            aho = aho & Par(command0, lReference) & ","
             aho = aho & lCheckLog & ")"
 
 
@@ -801,6 +875,7 @@ Public Class ClsStation
 
                 Try
 
+                    command0.Parameters.Clear()
                     aho = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -817,13 +892,13 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & SQLPvm(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & UCase(Me(a).qMessageIn) & "','" & UCase(Me(a).qMessageOut) & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & ",'" & Me(a).QInf & "','" & lCallsign & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
 
                     command0.CommandText = aho
                     command0.ExecuteNonQuery()
@@ -831,6 +906,7 @@ Public Class ClsStation
                 Catch ex As Exception
                     iDupes += 1
 
+                    command0.Parameters.Clear()
                     aho = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
@@ -847,13 +923,13 @@ Public Class ClsStation
             "qPoint," & _
             "qConf," & _
             "qInf," & _
-            "qLogKey) Values ('"
+            "qLogKey) Values ("
 
-                    aho = aho & Me(a).qWdate & "','" & Me(a).qUtc & "','" & SQLPvm(Me(a).qDate) & "','" & Me(a).qStation & "','" & _
-                        Me(a).qMode & "','"
-                    aho = aho & Me(a).qCallsign & "','" & Me(a).qMessageIn & "','" & Me(a).qMessageOut & "','"
-                    aho = aho & Me(a).qRvd & "','" & Me(a).qSnd & "','" & Me(a).qBand & "',"
-                    aho = aho & iDupes & ",0,0,'Dupe','" & lCallsign & "')"
+                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                        Par(command0, Me(a).qMode) & ","
+                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    aho = aho & iDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
 
 
                     command0.CommandText = aho
@@ -865,16 +941,19 @@ Public Class ClsStation
 
         Catch ex As Exception
 
-            command0.CommandText = "delete from Elogs where lCallsign='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from Elogs where lCallsign=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
 
-            command0.CommandText = "delete from Eqsos where qLogKey='" & lCallsign & "'"
+            command0.Parameters.Clear()
+            command0.CommandText = "delete from Eqsos where qLogKey=" & Par(command0, lCallsign)
             command0.ExecuteNonQuery()
+            Throw
 
         Finally
             Windows.Forms.Cursor.Current = Cursors.Default
+            database.Close()
         End Try
-        database.Close()
 
     End Sub
 
@@ -913,7 +992,7 @@ Public Class ClsStation
                             commandInsert.ExecuteNonQuery()
                         End Using
                     Catch ex As Exception
-                        BasLogTools.LogError(ex, $"Error in line {a}: {ex.Message}")
+                        BasLogTools.LogError(Err, $"Error in line {a}: {ex.Message}")
                     End Try
                 Next
 

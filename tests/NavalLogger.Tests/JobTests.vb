@@ -174,11 +174,12 @@ Public Class JobTests
         SaveStation("OH1AB")
         LogQso("OH9Z", "001")
         File.WriteAllLines(Folder & "in.cbr", {"START-OF-LOG: 3.0", "CALLSIGN: OH7CB", "NAME: Ann Other", "MEMBER-NRO: MI77", "CLASS-INFO: A",
-            "QSO: 7000 CW 2026-12-14 0905 OH7CB 599 011 OH2XY 599 MI12", "QSO: 14000 SSB 2026-12-14 0910 OH7CB 59 012 OH3ZZ 59 004", "END-OF-LOG:"})
+            "QSO: 7000 CW 2026-12-14 0905 OH7CB 599 011 OH2XY 599 MI12", "QSO: 14000 SSB 2026-12-14 0910 OH7CB 59 012 OH3ZZ 59 O'BRIEN", "END-OF-LOG:"})
         ChooseFile(Frm.OpenNewCabrilloLogToolStripMenuItem, Folder & "in.cbr")
         Assert.Single(Backups())
         Assert.Equal({"OH3ZZ", "OH2XY"}, GridCalls())
         Assert.Equal(1, Count("qCallsign='OH2XY' AND qBand=40 AND qMsgOut='011' AND qMsgIn='MI12' AND qPoints=10 AND qDate='2026-12-14 09:05:00'"))
+        Assert.Equal(1, Count("qCallsign='OH3ZZ' AND qMsgIn='O''BRIEN' AND qPoints=1"))
         Assert.Equal({"OH7CB", "MI77", "Ann Other", "Class A =  Naval stations all band mixed mode (single op)"}, {Frm.TextBox4.Text, Frm.TextBox5.Text, Frm.TextBox6.Text, Frm.ComboBox1.Text})
         Assert.Equal(13, Parameters.parLatestMsgOut)
     End Sub

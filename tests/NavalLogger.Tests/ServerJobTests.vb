@@ -86,11 +86,14 @@ Public Class ServerJobTests
 
     <Fact>
     Public Sub L18_ContestLogAndCheckLogLandOnTheServer()
+        Frm.TextBox7.Text = "1 O'Brien Street"
         SaveStation("OH1AB")
+        Parameters.parName = "John O'Brien"
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005", "40", "SSB")
         Assert.Equal({"E-log: E-Log Updated Successfull!" & vbLf}, SendLog(Frm.ContestLogToolStripMenuItem1))
         Assert.Equal("F,All Band,Mixed,Non Naval Station,1,1,11,1,2,0", ELog("OH1AB"))
+        Assert.Equal("John O'Brien|1 O'Brien Street", ServerValue("SELECT lName || '|' || lAddress FROM ELogs WHERE lCallsign='OH1AB'"))
         Assert.Equal(2L, ServerValue("SELECT COUNT(*) FROM EQsos WHERE qLogKey='OH1AB' AND qStation='OH1AB'"))
         Assert.Equal(1L, ServerValue("SELECT COUNT(*) FROM EQsos WHERE qCallsign='OH2XY' AND qMessageIn='MI12' AND qMessageOut='001' AND qBand=80 AND qMode='CW'"))
         Assert.Equal({"E-log: E-Log Updated Successfull!" & vbLf}, SendLog(Frm.ForCheckLogOnlyToolStripMenuItem))

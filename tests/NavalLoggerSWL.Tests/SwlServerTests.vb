@@ -38,6 +38,8 @@ Public Class SwlServerTests
     <Fact>
     Public Sub S12_ContestLogAndCheckLogLandOnTheServer()
         SaveStation("OH2SWL")
+        Parameters.parName = "Sam O'Brien"
+        Parameters.parAddress = "1 O'Brien Street"
         LogQso("OH1AA", "MI12", "OH3BB", "005")
         LogQso("OH4CC", "006", "OH3BB", "RN7")
         Assert.Equal({"Check again: Some Qsos times outside of Contest, Check Your Qsos"}, SendLog(Frm.ContestLogToolStripMenuItem1))
@@ -46,6 +48,7 @@ Public Class SwlServerTests
         Assert.Equal({"E-log: E-Log Updated Successfull!" & vbLf}, SendLog(Frm.ContestLogToolStripMenuItem1))
         Dim strLog = "SELECT lClass || ',' || lOpBand || ',' || lOpMode || ',' || lMember || ',' || lPoints || ',' || lMultiplayers || ',' || lQsos || ',' || lCheckLog FROM ELogs WHERE lCallsign='OH2SWL'"
         Assert.Equal("D,Single Band,CW,SWL Station,20,2,2,0", ServerValue(strLog))
+        Assert.Equal("Sam O'Brien|1 O'Brien Street", ServerValue("SELECT lName || '|' || lAddress FROM ELogs WHERE lCallsign='OH2SWL'"))
         Assert.Equal(1L, ServerValue("SELECT COUNT(*) FROM EQsos WHERE qLogKey='OH2SWL' AND qStation='OH1AA' AND qCallsign='OH3BB' AND qMessageOut='MI12' AND qMessageIn='005'"))
         Assert.Equal({"E-log: E-Log Updated Successfull!" & vbLf}, SendLog(Frm.ForCheckLogOnlyToolStripMenuItem))
         Assert.Equal("D,Single Band,CW,SWL Station,20,2,2,1", ServerValue(strLog))
