@@ -79,31 +79,32 @@ Public Class ClsAccesMembers
         Try
             'Defining SQL connection
             Dim connString As String = BasDataTools.strProvider & "Data Source=" & BasCommonTools.strAppFolder & BasDataTools.strDatabase
-            Dim connOle = BasDataTools.CreateConnection(connString)
-            connOle.Open()
+            Using connOle = BasDataTools.CreateConnection(connString)
+                connOle.Open()
 
 
-            Dim drMembers As System.Data.IDataReader = BasDataTools.ExecuteReader("SELECT Callsign,Name,Reference,Pref,Suff FROM members", connOle)
+                Dim drMembers As System.Data.IDataReader = BasDataTools.ExecuteReader("SELECT Callsign,Name,Reference,Pref,Suff FROM members", connOle)
 
-            While drMembers.Read()
-                ' The new member's Key equals its 1-based position, so Item(Count) right after Add
-                ' is always the row just added.
-                Me.Add(Me.Count + 1)
-                Me.Item(Me.Count).Callsign = Trim(drMembers.GetString(0))
-                ' Name is the only column checked for DBNull, and an empty string stands in for
-                ' it. A null in any other column throws.
-                If drMembers.IsDBNull(1) Then
-                    Me.Item(Me.Count).Name = ""
-                Else
-                    Me.Item(Me.Count).Name = drMembers.GetString(1)
-                End If
-                Me.Item(Me.Count).Reference = drMembers.GetString(2)
-                Me.Item(Me.Count).Pref = drMembers.GetString(3)
-                ' GetInt16 needs a 16-bit column. Any other type throws and ends the load.
-                Me.Item(Me.Count).Suff = drMembers.GetInt16(4)
-            End While
-            drMembers.Close()
-            connOle.Close()
+                While drMembers.Read()
+                    ' The new member's Key equals its 1-based position, so Item(Count) right after
+                    ' Add is always the row just added.
+                    Me.Add(Me.Count + 1)
+                    Me.Item(Me.Count).Callsign = Trim(drMembers.GetString(0))
+                    ' Name and Reference, the columns that may hold NULL, are checked for DBNull,
+                    ' and an empty string stands in for it.
+                    If drMembers.IsDBNull(1) Then
+                        Me.Item(Me.Count).Name = ""
+                    Else
+                        Me.Item(Me.Count).Name = drMembers.GetString(1)
+                    End If
+                    Me.Item(Me.Count).Reference = If(drMembers.IsDBNull(2), "", drMembers.GetString(2))
+                    Me.Item(Me.Count).Pref = drMembers.GetString(3)
+                    ' GetInt16 needs a 16-bit column. Any other type throws and ends the load.
+                    Me.Item(Me.Count).Suff = drMembers.GetInt16(4)
+                End While
+                drMembers.Close()
+                connOle.Close()
+            End Using
 
         Catch ex As Exception
             Dim strSub As String = System.Reflection.MethodInfo.GetCurrentMethod().Name

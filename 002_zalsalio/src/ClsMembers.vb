@@ -100,16 +100,15 @@ Public Class ClsMembers
 
                 End While
                 reader.Close()
+                ' Only a complete read replaces the local table. After a failed one the members
+                ' stored before stay.
+                UpdateAccess()  ' Open Access connection and read all members to Access
             Catch ex As Exception
                 Dim strSub As String = System.Reflection.MethodInfo.GetCurrentMethod().Name
                 BasLogTools.LogError(Err, "Error in metod " & strSub & ": " & ex.Message)
             Finally
-                ' UpdateAccess runs in Finally, after success or failure alike. After a failed
-                ' read it rewrites the local table with only the members read so far, which may be
-                ' none.
                 conn.Close()
                 'Closing SQL connection (for server version)
-                UpdateAccess()  ' Open Access connection and read all members to Access
 
             End Try
         End Using
@@ -126,20 +125,18 @@ Public Class ClsMembers
                 ' STEP 1: DELETE ALL ROWS
 
                 Dim deleteCommand As New OleDbCommand("DELETE FROM members", connection)
-                ' The delete commits on its own before any insert. The inserts run without a
-                ' transaction, so a failure partway leaves the table partly filled.
+                ' The delete and the inserts share one transaction, committed after the last
+                ' insert, so a failure partway leaves the table as it was.
                 Dim deleteTransaction = connection.BeginTransaction()
                 deleteCommand.Transaction = deleteTransaction
                 deleteCommand.ExecuteNonQuery()
-                deleteTransaction.Commit()
-                deleteTransaction.Dispose()
 
                 ' STEP 2: INSERT Loop
 
                 For i As Integer = 1 To Count
                     ' OLE DB parameters are positional for "?" placeholders. The names are
                     ' ignored, so the Add order must match the column list.
-                    Dim commandInsert As New OleDbCommand("INSERT INTO members (Callsign, Reference, Name, Pref, Suff) VALUES (?, ?, ?, ?, ?)", connection)
+                    Dim commandInsert As New OleDbCommand("INSERT INTO members (Callsign, Reference, Name, Pref, Suff) VALUES (?, ?, ?, ?, ?)", connection, deleteTransaction)
                     commandInsert.Parameters.Add("@Callsign", OleDbType.VarChar).Value = Item(i).Callsign
                     commandInsert.Parameters.Add("@Reference", OleDbType.VarChar).Value = Item(i).Reference
                     ' Names are trimmed and passed through Cle. An empty result is stored as NULL,
@@ -155,6 +152,8 @@ Public Class ClsMembers
                     commandInsert.Parameters.Add("@Suff", OleDbType.Integer).Value = Item(i).Suff
                     commandInsert.ExecuteNonQuery()
                 Next
+                deleteTransaction.Commit()
+                deleteTransaction.Dispose()
 
                 ' Transaction
                 Dim transaction = connection.BeginTransaction()

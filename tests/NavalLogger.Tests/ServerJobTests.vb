@@ -54,6 +54,12 @@ Public Class ServerJobTests
         LogQso("OH1AA", "FN101")
         SendLog(Frm.ContestLogToolStripMenuItem1)
         Assert.Equal(1L, ServerValue("SELECT qConf FROM EQsos WHERE qCallsign='OH1AA'"))
+        ' An update that cannot reach the server keeps the members read before.
+        SetServer(False)
+        Using New Dialogs()
+            Frm.UpdateMemberlistToolStripMenuItem.PerformClick()
+        End Using
+        Assert.Equal(5, FcnGetValue(Of Integer)("SELECT COUNT(*) FROM members"))
     End Sub
 
     <Fact>
