@@ -29,7 +29,9 @@ Module BasElLogs
 
             Dim dataReader As SqlDataReader = docmd.ExecuteReader()
             Dim uu As Integer = 0
+            Dim lngIds As New List(Of Long)
             While dataReader.Read()
+                lngIds.Add(GetValueOrDefault(Of Long)(dataReader, "Id"))
                 Dim st As New ClsStation
                 With st
                     .lCallsign = GetValueOrDefault(Of String)(dataReader, "lCallsign")
@@ -74,8 +76,13 @@ Module BasElLogs
             End While
             dataReader.Close()
             ' This runs only after the reader is closed, because a connection cannot run another
-            ' command while a reader on it is open.
-            UpDataWithSQLserver(Sconn, "UPDATE ELogs set readed=1")
+            ' command while a reader on it is open. Only the rows read above are marked, so a log
+            ' that arrived meanwhile stays unread.
+            For Each lngId As Long In lngIds
+                Dim cmdReaded As New SqlCommand("UPDATE ELogs set readed=1 where Id=@Id", Sconn)
+                cmdReaded.Parameters.AddWithValue("@Id", lngId)
+                cmdReaded.ExecuteNonQuery()
+            Next
 
             MsgBox("E-Logs Downloaded Successfull!" & vbLf, 64, "E-Logs")
 
@@ -96,7 +103,8 @@ Module BasElLogs
 
     ''' <summary>
     ''' Uses its own connection because the caller's reader still holds the first one. Errors are
-    ''' logged and not rethrown, so the caller saves the log with the QSOs read up to that point.
+    ''' logged and rethrown, so the caller neither saves a log with only part of its QSOs nor
+    ''' marks it read.
     ''' </summary>
     Private Sub ReadQsos(ByVal Station As ClsStation)
         Dim Sconn As New SqlConnection(connectionStringSQL)
@@ -118,7 +126,7 @@ Module BasElLogs
 
                 With Station
                     .Add(row)
-                    ' GetString throws on a NULL column, which ends the QSO read at that row.
+                    ' GetString throws on a NULL column, which ends the QSO read and the download.
                     .Item(row).qStation = dataReader.GetString(dataReader.GetOrdinal("qStation"))
                     .Item(row).qWdate = dataReader.GetString(dataReader.GetOrdinal("qWdate"))
                     .Item(row).qDate = dataReader.GetDateTime(dataReader.GetOrdinal("qDate"))
@@ -142,6 +150,7 @@ Module BasElLogs
             Dim currentMethodName As String = Reflection.MethodBase.GetCurrentMethod().Name
             Console.WriteLine("Error in metod " & currentMethodName & ": " & ex.Message)
             LogError(Err, "Error in metod " & currentMethodName & ": " & ex.Message)
+            Throw
         Finally
             Sconn.Close()
         End Try
@@ -153,16 +162,17 @@ Module BasElLogs
     Public Function FcnELogsWaiting() As Long
         Dim intCont As Long
         Try
-            Dim Sconn As New SqlConnection(connectionStringSQL)
-            Sconn.Open()
-            Dim docmd2 As New SqlCommand("SELECT * FROM ELogs where readed=0", Sconn)
-            Dim dataReader2 As SqlDataReader = docmd2.ExecuteReader()
-            While dataReader2.Read()
-                intCont += 1
-            End While
-            dataReader2.Close()
-            Sconn.Close()
-            Return intCont
+            Using Sconn As New SqlConnection(connectionStringSQL)
+                Sconn.Open()
+                Dim docmd2 As New SqlCommand("SELECT * FROM ELogs where readed=0", Sconn)
+                Dim dataReader2 As SqlDataReader = docmd2.ExecuteReader()
+                While dataReader2.Read()
+                    intCont += 1
+                End While
+                dataReader2.Close()
+                Sconn.Close()
+                Return intCont
+            End Using
 
         Catch ex As Exception
             Dim currentMethodName As String = Reflection.MethodBase.GetCurrentMethod().Name
@@ -177,16 +187,17 @@ Module BasElLogs
     Public Function FcnELogReplys() As Long
         Dim intCont As Long
         Try
-            Dim Sconn As New SqlConnection(connectionStringSQL)
-            Sconn.Open()
-            Dim docmd2 As New SqlCommand("SELECT * FROM ELogReplys", Sconn)
-            Dim dataReader2 As SqlDataReader = docmd2.ExecuteReader()
-            While dataReader2.Read()
-                intCont += 1
-            End While
-            dataReader2.Close()
-            Sconn.Close()
-            Return intCont
+            Using Sconn As New SqlConnection(connectionStringSQL)
+                Sconn.Open()
+                Dim docmd2 As New SqlCommand("SELECT * FROM ELogReplys", Sconn)
+                Dim dataReader2 As SqlDataReader = docmd2.ExecuteReader()
+                While dataReader2.Read()
+                    intCont += 1
+                End While
+                dataReader2.Close()
+                Sconn.Close()
+                Return intCont
+            End Using
 
         Catch ex As Exception
             Dim currentMethodName As String = Reflection.MethodBase.GetCurrentMethod().Name
@@ -210,7 +221,8 @@ Module BasElLogs
                 Dim dataReader As SqlDataReader = DoCmd2.ExecuteReader()
                 While dataReader.Read()
                     Dim strCallsign As String = dataReader.GetString(dataReader.GetOrdinal("lCallsign"))
-                    Dim strEmail As String = dataReader.GetString(dataReader.GetOrdinal("lEmail"))
+                    ' A NULL address reads as "", which is not valid, so that row is passed by.
+                    Dim strEmail As String = If(GetValueOrDefault(Of String)(dataReader, "lEmail"), "")
                     If BasNavy.IsItValidEmailAddress(strEmail) Then
                         ' The mail goes out before lel is set to 2, so if the update fails the
                         ' station is mailed again next time.

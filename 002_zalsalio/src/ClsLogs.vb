@@ -81,11 +81,12 @@ Public Class ClsLogs
             Using conn As SqlClient.SqlConnection = CType(BasDataTools.CreateConnection(connString), SqlClient.SqlConnection)
                 conn.Open()
 
-                ' The delete and the insert are separate commands with no transaction between
-                ' them. If the insert fails after the delete, the station has no row, and the
-                ' error is only logged.
+                ' The delete and the insert share one transaction. If the insert fails after the
+                ' delete, nothing is committed and the station keeps its row; the error is logged.
+                Dim transaction = conn.BeginTransaction()
                 Dim sqlDeleteQuery As String = "DELETE FROM Logs WHERE lCallsign = @oldCall"
                 Using sqlDeleteCommand As New SqlClient.SqlCommand(sqlDeleteQuery, conn)
+                    sqlDeleteCommand.Transaction = transaction
                     sqlDeleteCommand.Parameters.AddWithValue("@oldCall", strCall)
                     sqlDeleteCommand.ExecuteNonQuery()
                 End Using
@@ -104,6 +105,7 @@ Public Class ClsLogs
             )"
 
                 Using CheckCmdCheck As New SqlClient.SqlCommand(checkCmd, conn)
+                    CheckCmdCheck.Transaction = transaction
 
                     With TmpItem
                         Dim params = CheckCmdCheck.Parameters
@@ -134,6 +136,7 @@ Public Class ClsLogs
                     End With
 
                 End Using
+                transaction.Commit()
             End Using
 
         Catch ex As Exception

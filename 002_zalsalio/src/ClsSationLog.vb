@@ -190,10 +190,10 @@ Public Class ClsSationLog
     Public Sub ReadStationLog() ' Get Station Qsos 
         Dim cn As IDbConnection = CreateConnection(strConnectCommand)
         cn.Open()
-        ' Open and this query sit outside the Try. Their exceptions reach the caller instead of
-        ' LogError.
-        Dim readerlogs As IDataReader = ExecuteReader("Select * FROM Logs where lCallsign='" & Replace(lCallsign, "'", "''") & "'", cn)
+        ' Open sits outside the Try, so its exception reaches the caller instead of LogError. A
+        ' failed query is logged and the connection closed.
         Try
+            Dim readerlogs As IDataReader = ExecuteReader("Select * FROM Logs where lCallsign='" & Replace(lCallsign, "'", "''") & "'", cn)
 
             While readerlogs.Read
 
@@ -215,19 +215,20 @@ Public Class ClsSationLog
                 l1points = GetValueOrDefault(Of Integer)(readerlogs, "l1points")
                 l10points = GetValueOrDefault(Of Integer)(readerlogs, "l10points")
                 lReference = GetValueOrDefault(Of String)(readerlogs, "lReference")
-                Dim i As Integer = 1
+                Dim i As Integer = Count + 1
                 ' Ordered by qDate, so position 1 is the earliest contact. lOpMode, lOpBand and
                 ' lMember take that contact as their reference.
                 Dim readerqso As IDataReader = ExecuteReader("SELECT * FROM Qsos where qLogKey='" & Replace(lCallsign, "'", "''") & "' order by qDate", cn)
                 While readerqso.Read
-                    ' Add appends, so Item(i) is the contact just added only if no contacts were
-                    ' held before this load.
+                    ' Add appends, so i starts after the contacts already held and Item(i) is the
+                    ' contact just added.
                     Add(i)
                     Me.Item(i).qStation = GetValueOrDefault(Of String)(readerqso, "qStation")
                     Me.Item(i).qWdate = GetValueOrDefault(Of String)(readerqso, "qWdate")
                     Me.Item(i).qDate = GetValueOrDefault(Of Date)(readerqso, "qDate")
                     Me.Item(i).qUtc = GetValueOrDefault(Of String)(readerqso, "qUTC")
                     Me.Item(i).qCallsign = GetValueOrDefault(Of String)(readerqso, "qCallsign")
+                    Me.Item(i).qMessageIn = GetValueOrDefault(Of String)(readerqso, "qMessageIn")
                     Me.Item(i).qMessageOut = GetValueOrDefault(Of String)(readerqso, "qMessageOut")
                     Me.Item(i).qRvd = GetValueOrDefault(Of String)(readerqso, "qRvd")
                     Me.Item(i).qSnd = GetValueOrDefault(Of String)(readerqso, "qSnd")

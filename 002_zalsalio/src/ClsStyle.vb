@@ -23,22 +23,27 @@ Public Class ClsStyle
         Dim reader As IDataReader = ExecuteReader("Select * From fonts where Indexname='" & Replace(IndexName, "'", "''") & "'", cn)
 
         Dim intfontsize As Integer
-        If reader.Read Then
-            strFont = GetValueOrDefault(Of String)(reader, "FontName")
-            intfontsize = GetValueOrDefault(Of Integer)(reader, "FontSize")
-            lBold = GetValueOrDefault(Of Boolean)(reader, "Bold")
-            lItallic = GetValueOrDefault(Of Boolean)(reader, "Italic")
+        Try
+            If reader.Read Then
+                strFont = GetValueOrDefault(Of String)(reader, "FontName")
+                intfontsize = GetValueOrDefault(Of Integer)(reader, "FontSize")
+                lBold = GetValueOrDefault(Of Boolean)(reader, "Bold")
+                lItallic = GetValueOrDefault(Of Boolean)(reader, "Italic")
 
-            lEnable = GetValueOrDefault(Of Boolean)(reader, "Enable")
-            ' Color is stored as an ARGB hex string: "FF000000" is opaque black. A six-digit value
-            ' like "FF0000" has alpha 0 and draws nothing visible.
-            fontcolor = Color.FromArgb(Convert.ToInt32(GetValueOrDefault(Of String)(reader, "Color"), 16))
-            x = GetValueOrDefault(Of Integer)(reader, "x")
-            y = GetValueOrDefault(Of Integer)(reader, "y")
+                lEnable = GetValueOrDefault(Of Boolean)(reader, "Enable")
+                ' Color is stored as an ARGB hex string: "FF000000" is opaque black. A six-digit
+                ' value like "FF0000" has alpha 0 and draws nothing visible.
+                fontcolor = Color.FromArgb(Convert.ToInt32(GetValueOrDefault(Of String)(reader, "Color"), 16))
+                x = GetValueOrDefault(Of Integer)(reader, "x")
+                y = GetValueOrDefault(Of Integer)(reader, "y")
 
-            strContestname = GetValueOrDefault(Of String)(reader, "Contestname")
+                strContestname = GetValueOrDefault(Of String)(reader, "Contestname")
 
-        End If
+            End If
+        Finally
+            reader.Close()
+            cn.Close()
+        End Try
         Dim bitst As FontStyle = FontStyle.Regular
         Dim bitit As FontStyle = FontStyle.Regular
         objSolidBrush = New SolidBrush(fontcolor)
@@ -48,32 +53,35 @@ Public Class ClsStyle
         If lItallic Then
             bitit = FontStyle.Italic
         End If
-        reader.Close()
-        cn.Close()
 
         ' The ContestName style supplies its own text and ignores strText.
         If IndexName = "ContestName" Then
             strText = strContestname
         End If
 
-        Dim sizef As SizeF
-
-        sizef = g.MeasureString(strText, New Font(strFont, intfontsize, bitst Or bitit))
-
-        ' x = 0 centres the text across intImgWidth, with y as the top edge. Otherwise x,y is the
-        ' text's centre: x = 400 with a 200-wide text gives a left edge of 300.
-        If x = 0 Then
-            x = (intImgWidth - sizef.Width) / 2
-        Else
-            Dim s1 As Integer = x
-            Dim s2 As Integer = y
-            x = s1 - CInt(sizef.Width / 2)
-            y = s2 - CInt(sizef.Height / 2)
-        End If
-
+        ' A name with no row leaves Enable off, and with it the font size 0: nothing is measured
+        ' or drawn.
         If lEnable Then
-            g.DrawString(strText, New Font(strFont, intfontsize, bitst Or bitit), New SolidBrush(fontcolor), x, y)
+            Dim sizef As SizeF
+            Dim objFont As New Font(strFont, intfontsize, bitst Or bitit)
+
+            sizef = g.MeasureString(strText, objFont)
+
+            ' x = 0 centres the text across intImgWidth, with y as the top edge. Otherwise x,y is
+            ' the text's centre: x = 400 with a 200-wide text gives a left edge of 300.
+            If x = 0 Then
+                x = (intImgWidth - sizef.Width) / 2
+            Else
+                Dim s1 As Integer = x
+                Dim s2 As Integer = y
+                x = s1 - CInt(sizef.Width / 2)
+                y = s2 - CInt(sizef.Height / 2)
+            End If
+
+            g.DrawString(strText, objFont, objSolidBrush, x, y)
+            objFont.Dispose()
         End If
+        objSolidBrush.Dispose()
 
         Return g
 
