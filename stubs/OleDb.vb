@@ -2,8 +2,8 @@
 ' classes, only the members the program calls. The .mdb file is an SQLite database reached
 ' through Mono.Data.Sqlite (ADOX.vb makes it). OleDbCommand does what Jet does and SQLite does not
 ' for the SQL the program sends: tables built column by column, AUTOINCREMENT, ADD CONSTRAINT
-' PRIMARY KEY, text compared without case, TOP n, #date# literals, dates written as culture text,
-' Val(), ? and @name parameters bound by position.
+' PRIMARY KEY, Now() defaults, text compared without case, TOP n, #date# literals, dates written
+' as culture text, Val(), ? and @name parameters bound by position.
 Imports System.Data.Common
 Imports System.Globalization
 Imports System.IO
@@ -406,13 +406,15 @@ Namespace Global.System.Data.OleDb
             strColumn = Regex.Replace(strColumn, "\bAUTOINCREMENT(\s+CONSTRAINT\s+\w+\s+PRIMARY\s+KEY)?", "INTEGER PRIMARY KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
             ' Jet compares text without regard to case.
             strColumn = Regex.Replace(strColumn, "\bText\s*\(\d+\)", "TEXT COLLATE NOCASE", RegexOptions.IgnoreCase)
+            ' Jet's Now() default is the local date and time when the row is written.
+            strColumn = Regex.Replace(strColumn, "\bDEFAULT\s+Now\(\)", "DEFAULT (datetime('now', 'localtime'))", RegexOptions.IgnoreCase)
             If CLng(Sqlite("SELECT COUNT(*) FROM [" & strTable & "]").ExecuteScalar()) > 0 Then
                 Return Sqlite("ALTER TABLE [" & strTable & "] ADD COLUMN " & strColumn).ExecuteNonQuery()
             End If
             Dim cmd As SqliteCommand = Sqlite("SELECT sql FROM sqlite_master WHERE type='table' AND name=@p0 COLLATE NOCASE")
             cmd.Parameters.Add(New SqliteParameter("@p0", strTable))
             Dim strCreate As String = CStr(cmd.ExecuteScalar())
-            strCreate = Regex.Replace(strCreate.TrimEnd().TrimEnd(")"c), "\(JetNoColumns$", "(")
+            strCreate = Regex.Replace(Regex.Replace(strCreate, "\)\s*$", ""), "\(JetNoColumns$", "(")
             strCreate &= If(strCreate.EndsWith("("), "", ", ") & strColumn & ")"
             Sqlite("DROP TABLE [" & strTable & "]").ExecuteNonQuery()
             Return Sqlite(strCreate).ExecuteNonQuery()

@@ -143,9 +143,9 @@ Module BasCommonTools
         Try
 
             Dim regex As New Regex("^(?<key>\w+)=(?<value>.*)$")
-            ' strIniFile is appended to strAppFolder with no separator, so it must be a bare name
-            ' relative to that folder.
-            Dim filePath As String = strAppFolder + strIniFile
+            ' The file name given, else strIniFile, is appended to strAppFolder with no separator, so
+            ' it must be a bare name relative to that folder.
+            Dim filePath As String = strAppFolder + If(Trim(strFilename) = "", strIniFile, strFilename)
 
             ColIni = Nothing
             ColIni = New Collection
@@ -200,10 +200,12 @@ Module BasCommonTools
 
         Catch ex As Exception
 
-            ' Only error 76 leads to creating the folder; every other failure is swallowed
-            ' silently.
+            ' Only error 76 leads to creating the folder; every other failure is logged.
             If Err.Number = 76 Then
                 MkDir(ProgramPath)
+            Else
+                Dim strCurrentMethod As String = System.Reflection.MethodBase.GetCurrentMethod().Name
+                LogError(Err, "Error in metod " + strCurrentMethod + ": " + ex.Message)
             End If
 
         End Try
@@ -214,9 +216,8 @@ Module BasCommonTools
     ' Palauttaa annetun päivämäärän SQL-kelpoisessa muodossa
     Public Function FcnSQLPvm(ByVal x As Object) As String
         If Not IsDate(x) Then
-            ' Anything IsDate rejects, including Nothing, gets this fixed text, which has no #
-            ' delimiters.
-            Return "01.01.1900"
+            ' Anything IsDate rejects, including Nothing, gets 1 January 1900 in the same form.
+            Return "#1900/01/01#"
         End If
         Dim d As Date = CDate(x)
 

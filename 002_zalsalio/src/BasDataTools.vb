@@ -173,14 +173,14 @@ Module BasDataTools
     ''' so the schema builders below can run statement after statement even when some fail.
     ''' </summary>
     Public Sub UpdateWithSQL(ByVal sSQL As String, Optional NoLogWriting As Boolean = False)
+        Dim connection As IDbConnection = Nothing
         Try
-            Dim connection = CreateConnection(strConnectCommand)
+            connection = CreateConnection(strConnectCommand)
             connection.Open()
             Dim command = connection.CreateCommand() ' Luo komentoobjekti
             command.CommandText = sSQL
 
             command.ExecuteNonQuery() ' Suorita KOMENTO = INSERT INTO / UPDATE
-            connection.Close()
 
         Catch ex As Exception
             ' NoLogWriting suppresses only logging. The failure is swallowed either way.
@@ -189,22 +189,29 @@ Module BasDataTools
                 LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
             End If
 
+        Finally
+            If connection IsNot Nothing Then connection.Close()
         End Try
     End Sub
 
     ''' <summary>
-    ''' Every error is ignored silently, so the caller cannot tell whether the statement ran.
+    ''' Every error is logged and then swallowed, so the caller cannot tell whether the statement
+    ''' ran.
     ''' </summary>
     Public Sub UpdateWithSQLandConnection(ByVal sSQL As String, ByVal strConnection As String)
+        Dim connection As IDbConnection = Nothing
         Try
-            Dim connection = CreateConnection(strConnection)
+            connection = CreateConnection(strConnection)
             connection.Open()
             Dim command = connection.CreateCommand() ' Luo komentoobjekti
             command.CommandText = sSQL
 
             command.ExecuteNonQuery() ' Suorita KOMENTO = INSERT INTO / UPDATE
-            connection.Close()
         Catch ex As Exception
+            Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
+            LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
+        Finally
+            If connection IsNot Nothing Then connection.Close()
         End Try
     End Sub
 
@@ -348,7 +355,7 @@ Module BasDataTools
     ''' Returns the first column of the first row as text. No row, NULL and errors all give "".
     ''' </summary>
     Public Function GetDataRowWithSQLWithConnection(ByVal connection As DbConnection, ByVal Sql As String) As String
-        Dim reader As IDataReader
+        Dim reader As IDataReader = Nothing
         Dim command As IDbCommand
 
         Try
@@ -367,6 +374,9 @@ Module BasDataTools
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
             Return ""
 
+        Finally
+            ' The connection is the caller's and stays open; only the reader is closed.
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
     End Function
@@ -1042,7 +1052,7 @@ Module BasDataTools
         UpdateWithSQL("ALTER TABLE Qsos ADD COLUMN qPoint Integer DEFAULT 0", False)
         UpdateWithSQL("ALTER TABLE Qsos ADD COLUMN qConf Integer DEFAULT 0", False)
         UpdateWithSQL("ALTER TABLE Qsos ADD COLUMN qInf Text(255)", False)
-        UpdateWithSQL("ALTER TABLE Qsos ADD COLUMN savetime DateTime NOT NULL DEFAULT #Now()#", False)
+        UpdateWithSQL("ALTER TABLE Qsos ADD COLUMN savetime DateTime NOT NULL DEFAULT Now()", False)
         ' qDupe is part of the unique index, so the same contact may be stored again only with a
         ' different qDupe value.
         UpdateWithSQL("CREATE UNIQUE INDEX Inx_Logs ON Qsos (qCallsign, qStation, qLogKey, qBand, qMode, qDupe)", False)

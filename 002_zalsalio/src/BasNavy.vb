@@ -480,18 +480,22 @@ Module BasNavy
     End Sub
     ''' <summary>
     ''' Keeps xparameters to a single row by deleting every row and then inserting the current
-    ''' Parameters.
+    ''' Parameters, in one transaction: when the insert fails, the stored row stays and the user
+    ''' is told.
     ''' </summary>
     Public Sub SubSaveParametersFromLogger()
 
+        Dim conn As IDbConnection = Nothing
+        Dim transaction As IDbTransaction = Nothing
         Try
-            Dim conn As IDbConnection = BasDataTools.CreateConnection(BasDataTools.strConnectCommand)
+            conn = BasDataTools.CreateConnection(BasDataTools.strConnectCommand)
 
             If conn.State = ConnectionState.Closed Then
                 conn.Open()
             End If
+            transaction = conn.BeginTransaction()
 
-            Using cmdDelete As New OleDbCommand("DELETE FROM xparameters", conn)
+            Using cmdDelete As New OleDbCommand("DELETE FROM xparameters", conn, transaction)
                 cmdDelete.ExecuteNonQuery()
             End Using
 
@@ -500,7 +504,7 @@ Module BasNavy
             Dim insertQuery As String = "INSERT INTO xparameters (parCallsign, parName, parMemberNro, parClass, parOperators, parAddress, parSingleClub, parLatestMsgOut, parEmail, parMode, parBand) " &
                                     "VALUES (@callsign, @name, @membernro, @class, @operators, @address, @singleclub, @latestmsg, @email, @mode, @band)"
 
-            Using cmdInsert As New OleDbCommand(insertQuery, conn)
+            Using cmdInsert As New OleDbCommand(insertQuery, conn, transaction)
                 cmdInsert.Parameters.AddWithValue("@callsign", Parameters.parCallsign)
                 cmdInsert.Parameters.AddWithValue("@name", Parameters.parName)
                 cmdInsert.Parameters.AddWithValue("@membernro", Parameters.parMemberNro)
@@ -514,10 +518,17 @@ Module BasNavy
                 cmdInsert.Parameters.AddWithValue("@band", Parameters.parBand)
                 cmdInsert.ExecuteNonQuery()
             End Using
+            transaction.Commit()
 
             MsgBox("Parameters saved successfully.", vbInformation, "Ready")
 
         Catch ex As Exception
+            If transaction IsNot Nothing Then transaction.Rollback()
+            Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
+            LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
+            MsgBox("Parameters not saved: " & ex.Message, vbExclamation, "Failed")
+        Finally
+            If conn IsNot Nothing Then conn.Close()
         End Try
 
     End Sub
@@ -557,14 +568,17 @@ Module BasNavy
     End Sub
     Public Sub SubSaveParametersFromDORTELIN()
 
+        Dim conn As IDbConnection = Nothing
+        Dim transaction As IDbTransaction = Nothing
         Try
-            Dim conn As IDbConnection = BasDataTools.CreateConnection(BasDataTools.strConnectCommand)
+            conn = BasDataTools.CreateConnection(BasDataTools.strConnectCommand)
 
             If conn.State = ConnectionState.Closed Then
                 conn.Open()
             End If
+            transaction = conn.BeginTransaction()
 
-            Using cmdDelete As New OleDbCommand("DELETE FROM xparameters", conn)
+            Using cmdDelete As New OleDbCommand("DELETE FROM xparameters", conn, transaction)
                 cmdDelete.ExecuteNonQuery()
             End Using
 
@@ -573,7 +587,7 @@ Module BasNavy
             Dim insertQuery As String = "INSERT INTO xparameters (parCallsign, parName, parReference,parAddress, parEmail, parMode, parBand) " &
                                     "VALUES (@callsign, @name, @reference, @address,  @email, @mode, @band)"
 
-            Using cmdInsert As New OleDbCommand(insertQuery, conn)
+            Using cmdInsert As New OleDbCommand(insertQuery, conn, transaction)
                 cmdInsert.Parameters.AddWithValue("@callsign", Parameters.parCallsign)
                 cmdInsert.Parameters.AddWithValue("@name", Parameters.parName)
                 cmdInsert.Parameters.AddWithValue("@reference", Parameters.parMemberNro)
@@ -583,10 +597,17 @@ Module BasNavy
                 cmdInsert.Parameters.AddWithValue("@band", Parameters.parBand)
                 cmdInsert.ExecuteNonQuery()
             End Using
+            transaction.Commit()
 
             MsgBox("Parameters saved successfully.", vbInformation, "Saved")
 
         Catch ex As Exception
+            If transaction IsNot Nothing Then transaction.Rollback()
+            Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
+            LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
+            MsgBox("Parameters not saved: " & ex.Message, vbExclamation, "Failed")
+        Finally
+            If conn IsNot Nothing Then conn.Close()
         End Try
 
     End Sub
@@ -1074,7 +1095,7 @@ Module BasNavy
 
         lngOneQsos = FcnGetValue(Of Long)("Select Sum(qpoint) from qsos where qLogKey='" & Replace(strStation, "'", "''") & "'")
 
-        lngMultis = GetRowCount("Select qCallsign from Qsos Where qPoint=10 and qlogkey='" & Replace(strStation, "'", "''") & "' group by qCallsign")
+        lngMultis = GetRowCountOld("Select qCallsign from Qsos Where qPoint=10 and qlogkey='" & Replace(strStation, "'", "''") & "' group by qCallsign")
 
         lngQsosPointsMultiplied = Math.Max(lngMultis, 1) * lngOneQsos
 
@@ -1400,7 +1421,7 @@ Module BasNavy
             MsgBox(ex.Message)
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
-            SubMoveToFailedFolder(strFilename)
+            SubMoveToFailedFolder(Path.GetFileName(strFilename))
         End Try
 
     End Sub
@@ -1690,7 +1711,7 @@ Module BasNavy
                 ' When the first parse fails, the raw input is read year-first: ten characters as
                 ' YYYY?MM?DD, otherwise as YYYYMMDD. This is the path taken by 8-digit year-first
                 ' dates, which do not fit the DDMMYYYY layout above.
-                If Val(Left(strDateData, 4)) = Now.Year Or Now.Year - 1 Then
+                If Val(Left(strDateData, 4)) = Now.Year Or Val(Left(strDateData, 4)) = Now.Year - 1 Then
                     If Len(strDateData) = 10 Then
                         strDate = Left$(strDateData, 4) & "-" & Mid$(strDateData, 6, 2) & "-" & Right$(strDateData, 2)
                     Else
@@ -1754,8 +1775,8 @@ Module BasNavy
 
         Dim rs As IDataReader
         Dim rs2 As IDataReader
-        ' This local hides the module-level ClsSationLog, so the loaded data stays in this object.
-        Dim ClsSationLog As New ClsSationLog
+        ' The log is loaded into the module-level ClsSationLog, where callers read it.
+        ClsSationLog = New ClsSationLog
         Dim connSQL As IDbConnection = BasDataTools.CreateConnection(BasDataTools.strConnectCommand)
         '  Avataan tietokantayhteys
         connSQL.Open()
@@ -1793,6 +1814,7 @@ Module BasNavy
                     ClsSationLog(i).qDate = BasDataTools.GetValueOrDefault(Of DateTime)(rs2, "qDate")
                     ClsSationLog(i).qUtc = BasDataTools.GetValueOrDefault(Of String)(rs2, "qUTC")
                     ClsSationLog(i).qCallsign = BasDataTools.GetValueOrDefault(Of String)(rs2, "qCallsign")
+                    ClsSationLog(i).qMessageIn = BasDataTools.GetValueOrDefault(Of String)(rs2, "qMessageIn")
                     ClsSationLog(i).qMessageOut = BasDataTools.GetValueOrDefault(Of String)(rs2, "qMessageOut")
                     ClsSationLog(i).qRvd = BasDataTools.GetValueOrDefault(Of String)(rs2, "qRvd")
                     ClsSationLog(i).qSnd = BasDataTools.GetValueOrDefault(Of String)(rs2, "qSnd")

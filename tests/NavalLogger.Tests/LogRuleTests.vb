@@ -97,6 +97,42 @@ Public Class LogRuleTests
         Assert.Equal("004", Frm.TextBox3.Text)
     End Sub
 
+    ''' <summary>
+    ''' The contest's own database, where submitted logs are scored: rows get their save time,
+    ''' a log scores its points times its distinct 10-point calls, a station log loads for its
+    ''' callers, and a lookup on a connection that the caller keeps open does not hold the file.
+    ''' </summary>
+    <Fact>
+    Public Sub ContestDatabaseScoresAndLoadsStationLogs()
+        Dim strOld = strConnectCommand
+        CreateNewAccessDatabase(Folder & "contest.mdb", strProvider)
+        strConnectCommand = strProvider & "Data Source=" & Folder & "contest.mdb"
+        Try
+            subCreateBELSATRODatabase()
+            UpdateWithSQL("INSERT INTO Logs (lCallsign, lHandAdded) VALUES ('OH1AB', 0)")
+            For Each q In {"'OH2XY', 80, 'MI12', '001', 10", "'OH2XY', 40, 'MI12', '002', 10", "'OH3ZZ', 80, '005', '003', 1", "'SM5AB', 80, 'FN3', '004', 10"}
+                UpdateWithSQL("INSERT INTO Qsos (qStation, qLogKey, qMode, qCallsign, qBand, qMessageIn, qMessageOut, qPoint) VALUES ('OH1AB', 'OH1AB', 'CW', " & q & ")")
+            Next
+            Assert.InRange(FcnGetValue(Of Date)("SELECT savetime FROM Qsos"), Date.Now.AddMinutes(-1), Date.Now)
+            Dim score = Function() FcnGetValue(Of String)("SELECT lMultiplayers || ',' || lPoints || ',' || lScoreTotal FROM Logs")
+            ReCalculatePoints("OH1AB")
+            Assert.Equal("2,31,62", score())
+            UpdateWithSQL("UPDATE Logs SET lMultiplayers = 0, lScoreTotal = 0")
+            ReCalculatePointsSWL("OH1AB")
+            Assert.Equal("2,31,62", score())
+            ReadStationLog("OH1AB")
+            Assert.Equal({"OH1AB", "4", "31"}, {BasNavy.ClsSationLog.lCallsign, CStr(BasNavy.ClsSationLog.lQsos()), CStr(BasNavy.ClsSationLog.lPoints())})
+            Using conn = CreateConnection(strConnectCommand)
+                conn.Open()
+                Assert.Equal("OH1AB", GetDataRowWithSQLWithConnection(conn, "SELECT lCallsign FROM Logs"))
+                UpdateWithSQL("UPDATE Logs SET lEmail = 'oh1ab@example.com'")
+                Assert.Equal("oh1ab@example.com", FcnGetValue(Of String)("SELECT lEmail FROM Logs"))
+            End Using
+        Finally
+            strConnectCommand = strOld
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ImportKeepsQsosWithFieldsMissing()
         SaveStation("OH1AB")
