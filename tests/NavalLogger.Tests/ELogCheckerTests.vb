@@ -1,9 +1,8 @@
-Imports System.Drawing
 Imports zalsalio
 
 ''' <summary>
-''' The E-Log checker's code, which no menu of the programs reaches: its own database (made by
-''' subCreateBELSATRODatabase) and the contest server's ELogs and EQsos.
+''' The E-Log checker's code, which no menu of the programs reaches: it reads the logs sent to the
+''' contest server's ELogs and EQsos into its own database (made by subCreateBELSATRODatabase).
 ''' </summary>
 Public Class ELogCheckerTests
     Inherits ProgramTest
@@ -13,37 +12,29 @@ Public Class ELogCheckerTests
     End Sub
 
     <Fact>
-    Public Sub StoredLogIsScoredAndAStyleWithoutRowDrawsNothing()
-        CreateNewAccessDatabase(Folder & "E-Logs.mdb", strProvider, True)
-        strConnectCommand = strProvider & "Data Source=" & Folder & "E-Logs.mdb"
-        subCreateBELSATRODatabase()
-        ' The stand-in refuses Logs' DEFAULT Now(): Logs gets the columns the log reader takes.
-        UpdateWithSQL("CREATE TABLE Logs (lCallsign, lAddress, lAssisted, lBand, lClass, lOperator, lName, lOperators, lPower, lMode, lEmail, lFilename, lEl, l1points, l10points, lReference)")
-        UpdateWithSQL("INSERT INTO Logs (lCallsign) VALUES ('OH1AB')")
-        UpdateWithSQL("INSERT INTO Qsos (qStation, qLogKey, qCallsign, qMessageIn, qMessageOut, qBand, qMode) VALUES ('OH1AB', 'OH1AB', 'OH2XY', 'MI12', '001', 80, 'CW')")
-        UpdateWithSQL("INSERT INTO Qsos (qStation, qLogKey, qCallsign, qMessageIn, qMessageOut, qBand, qMode) VALUES ('OH1AB', 'OH1AB', 'OH3ZZ', '005', '002', 80, 'CW')")
-        Dim log As New ClsSationLog With {.lCallsign = "OH1AB"}
-        log.ReadStationLog()
-        Assert.Equal({11, 1}, {log.lPoints, log.lmultiplayers})
-        Using bmp As New Bitmap(100, 20), g = Graphics.FromImage(bmp)
-            Assert.Same(g, New ClsStyle().FcnReadStyle("Callsign", "OH1AB", g))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ELogWhoseQsosCannotBeReadStaysUnread()
+    Public Sub ELogIsSavedScoredAndClassedAndMarkedReadOnlyOnceItsQsosRead()
         strReadedFolder = Folder
-        ServerValue("INSERT INTO ELogs (lCallsign, lClass, lEmail) VALUES ('OH1AB', 'A', 'john@example.com')")
-        ServerValue("INSERT INTO EQsos (qWdate, qUtc, qDate, qStation, qMode, qCallsign, qMessageIn, qMessageOut, qRVD, qSND, qBand, qLogKey) VALUES ('15.12.2026', '1200', NULL, 'OH1AB', 'CW', 'OH2XY', 'MI12', '001', '599', '599', 80, 'OH1AB')")
+        CreateNewAccessDatabase(Folder & "checker.mdb", strProvider, True)
+        strConnectCommand = strProvider & "Data Source=" & Folder & "checker.mdb"
+        subCreateBELSATRODatabase()
+        GetAllClubs()
+        ServerValue("INSERT INTO ELogs (lCallsign, lClass, lName, lAddress, lOperators, lEmail) VALUES ('OH7CB', 'A', 'Pat O''Brien', '1 O''Brien Street', 'OH7CB OH8CD', 'pat@example.com')")
+        For Each strQso In {"'OH2XY', 'MI12', NULL", "'OH3ZZ', 'O''BRIEN', '2026-12-14 09:02:00'"}
+            ServerValue("INSERT INTO EQsos (qWdate, qUtc, qStation, qMode, qMessageOut, qRVD, qSND, qBand, qLogKey, qCallsign, qMessageIn, qDate) VALUES ('2026-12-14', '0901', 'OH7CB', 'CW', 'MI77', '599', '599', 40, 'OH7CB', " & strQso & ")")
+        Next
+        ' A QSO that can't be read keeps the whole log unread.
         Using New Dialogs()
             ReadSQLLogs()
         End Using
         Assert.Equal(0L, ServerValue("SELECT readed FROM ELogs"))
-        ServerValue("UPDATE EQsos SET qDate='2026-12-15 12:00:00'")
+        ServerValue("UPDATE EQsos SET qDate='2026-12-14 09:01:00' WHERE qDate IS NULL")
         Using New Dialogs()
             ReadSQLLogs()
         End Using
         Assert.Equal(1L, ServerValue("SELECT readed FROM ELogs"))
+        ' Two operators make a multi-operator entry (class E).
+        Assert.Equal("Pat O'Brien|1 O'Brien Street|E|Naval Station|11|2", FcnGetValue(Of String)("SELECT lName || '|' || lAddress || '|' || lClass || '|' || lMember || '|' || lPoints || '|' || lQsos FROM Logs"))
+        Assert.Equal(1, FcnGetValue(Of Integer)("SELECT COUNT(*) FROM Qsos WHERE qCallsign='OH3ZZ' AND qMessageIn='O''BRIEN' AND qDate='2026-12-14 09:02:00'"))
     End Sub
 
 End Class

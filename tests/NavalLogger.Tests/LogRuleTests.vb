@@ -122,6 +122,13 @@ Public Class LogRuleTests
             Assert.Equal("2,31,62", score())
             ReadStationLog("OH1AB")
             Assert.Equal({"OH1AB", "4", "31"}, {BasNavy.ClsSationLog.lCallsign, CStr(BasNavy.ClsSationLog.lQsos()), CStr(BasNavy.ClsSationLog.lPoints())})
+            Dim log As New ClsSationLog With {.lCallsign = "OH1AB"}
+            log.ReadStationLog()
+            Assert.Equal({31, 3}, {log.lPoints, log.lmultiplayers})
+            ' A style name with no row draws nothing.
+            Using bmp As New Drawing.Bitmap(100, 20), g = Drawing.Graphics.FromImage(bmp)
+                Assert.Same(g, New ClsStyle().FcnReadStyle("Callsign", "OH1AB", g))
+            End Using
             Using conn = CreateConnection(strConnectCommand)
                 conn.Open()
                 Assert.Equal("OH1AB", GetDataRowWithSQLWithConnection(conn, "SELECT lCallsign FROM Logs"))
@@ -144,32 +151,6 @@ Public Class LogRuleTests
         ChooseFile(Frm.OpenADIFLogToolStripMenuItem, Folder & "short.adi")
         Assert.Equal({"1899-12-30 00:00|SM5AB|40|CW||||MI5|10", "2026-12-14 09:10|OH3ZZ|20|SSB|||||1"}, Qsos())
         Assert.Equal(2, Frm.DataGridView1.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
-    End Sub
-
-    ''' <summary>
-    ''' The E-Log checker saves each log it reads from the server (BasElLogs.ReadSQLLogs) into its
-    ''' own database, here made with the columns the save uses, then scores and classes it.
-    ''' </summary>
-    <Fact>
-    Public Sub ELogCheckerKeepsTheLogAndClassesTwoOperatorsAsMultiOp()
-        CreateNewAccessDatabase(Folder & "checker.mdb", strProvider, True)
-        strConnectCommand = strProvider & "Data Source=" & Folder & "checker.mdb"
-        UpdateWithSQL("CREATE TABLE Logs (lContest TEXT, lCallsign TEXT PRIMARY KEY, lOperator TEXT, lBand TEXT, lMode TEXT, lPower TEXT, lClass TEXT, lAssisted TEXT, lOperators TEXT, lDuplicates TEXT, lName TEXT, lAddress TEXT, lEmail TEXT, lFilename TEXT, " &
-                      "lQsos INT, lHandAdded INT, lEl INT, lMultiplayers INT, lPoints INT, lScoreTotal INT, lOpBand TEXT, lOpMode TEXT, lMember TEXT, l1points INT, l10points INT, lReference TEXT, lCheckLog INT)")
-        UpdateWithSQL("CREATE TABLE Qsos (Id INTEGER PRIMARY KEY AUTOINCREMENT, qStation TEXT, qLogKey TEXT, qWdate TEXT, qDate DATETIME, qUtc TEXT, qCallsign TEXT, qMessageIn TEXT, qMessageOut TEXT, qRvd TEXT, qSnd TEXT, qBand INT, qMode TEXT, qDupe INT, qPoint INT, qConf INT, qInf TEXT)")
-        UpdateWithSQL("CREATE TABLE Clubs (Callsign TEXT)")
-        GetAllClubs()
-        Dim st As New ClsStation With {.lContest = "NAVAL", .lCallsign = "OH7CB", .lName = "Pat O'Brien", .lAddress = "1 O'Brien Street", .lOperators = "OH7CB OH8CD", .lFilename = "OH7CB E-log.cbr"}
-        For Each strQso In {"OH2XY MI12", "OH3ZZ O'BRIEN"}
-            With st.Add(st.Count + 1)
-                .qStation = "OH7CB" : .qSnd = "599" : .qMessageOut = "MI77" : .qRvd = "599" : .qBand = 40 : .qMode = "CW"
-                .qDate = New Date(2026, 12, 14, 9, st.Count, 0) : .qWdate = "2026-12-14" : .qUtc = .qDate.ToString("HHmm")
-                .qCallsign = strQso.Split(" "c)(0) : .qMessageIn = strQso.Split(" "c)(1)
-            End With
-        Next
-        st.SubSaveLog()
-        Assert.Equal("Pat O'Brien|1 O'Brien Street|E|Naval Station|11|2", FcnGetValue(Of String)("SELECT lName || '|' || lAddress || '|' || lClass || '|' || lMember || '|' || lPoints || '|' || lQsos FROM Logs"))
-        Assert.Equal(1, FcnGetValue(Of Integer)("SELECT COUNT(*) FROM Qsos WHERE qCallsign='OH3ZZ' AND qMessageIn='O''BRIEN' AND qDate='2026-12-14 09:02:00'"))
     End Sub
 
 End Class
