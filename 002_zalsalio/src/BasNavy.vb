@@ -121,12 +121,12 @@ Module BasNavy
                 ' Tarkistetaan onko asema ollut operaattorina
                 Dim ReadValue As Boolean = False
 
-                ' Three or more space-separated operator entries (UBound > 1) mark a
-                ' multi-operator entry. Example: "A B C" gives UBound 2 and counts, while "A B"
-                ' gives 1 and does not. Operators separated only by the commas that replaced CrLf
+                ' Two or more space-separated operator entries (UBound > 0) mark a
+                ' multi-operator entry. Example: "A B" gives UBound 1 and counts, while "A" gives
+                ' 0 and does not. Operators separated only by the commas that replaced CrLf
                 ' count as a single word.
                 Dim words As String() = Trim(.lOperators).Split(New Char() {" "c})
-                If UBound(words) > 1 Then
+                If UBound(words) > 0 Then
                     ReadValue = True
                 End If
 
@@ -2033,8 +2033,8 @@ Module BasNavy
 
     ''' <summary>
     ''' Writes the whole Qsos table as a Cabrillo log. Header values come from Parameters, not from
-    ''' the QSOs, and every QSO line carries the own callsign from Parameters. Errors are only
-    ''' logged.
+    ''' the QSOs, and every QSO line carries the own callsign from Parameters. Errors are logged
+    ''' and shown.
     ''' </summary>
     Public Sub WriteQSOToTextFile(ByVal filePath As String)
         Dim conn As IDbConnection = BasDataTools.CreateConnection(BasDataTools.strConnectCommand)
@@ -2109,6 +2109,7 @@ Module BasNavy
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
+            MsgBox(ex.Message)
         Finally
             conn.Close()
         End Try
@@ -2209,6 +2210,7 @@ Module BasNavy
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
+            MsgBox(ex.Message)
         Finally
             conn.Close()
         End Try
@@ -2823,7 +2825,7 @@ Module BasNavy
     ''' Reads a Cabrillo file into the caller's ClsStation and saves it with SubSaveLogtoLogger. The
     ''' keys match the header that WriteQSOToTextFile writes (MEMBER-NRO, CLASS-INFO). A QSO line
     ''' with fewer than nine fields throws on ColLineData(9), and through the catch nothing is
-    ''' saved.
+    ''' saved and the error is shown.
     ''' </summary>
     Public Sub SubReadCabrilloToLogger(ByVal ClsStation As ClsStation, ByVal strFilename As String)
 
@@ -2978,6 +2980,7 @@ Module BasNavy
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
+            MsgBox(ex.Message)
         Finally
             Cursor.Current = Cursors.Default
         End Try

@@ -151,6 +151,9 @@ Public Class LogRuleTests
         ChooseFile(Frm.OpenADIFLogToolStripMenuItem, Folder & "short.adi")
         Assert.Equal({"1899-12-30 00:00|SM5AB|40|CW||||MI5|10", "2026-12-14 09:10|OH3ZZ|20|SSB|||||1"}, Qsos())
         Assert.Equal(2, Frm.DataGridView1.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+        ' A QSO line too short to read is reported, not passed over in silence.
+        File.WriteAllLines(Folder & "shorter.cbr", {"CALLSIGN: OH7CB", "QSO: 7000 CW 2026-12-14 0905 OH7CB 599"})
+        Assert.Single(ChooseFile(Frm.OpenNewCabrilloLogToolStripMenuItem, Folder & "shorter.cbr"))
     End Sub
 
 End Class

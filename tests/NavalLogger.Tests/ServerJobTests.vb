@@ -123,7 +123,7 @@ Public Class ServerJobTests
         UpdateWithSQL("DELETE FROM qsos WHERE qMode='CW'")
         SendLog(Frm.ContestLogToolStripMenuItem1)
         Assert.StartsWith("C,Single Band,SSB,", ELog("OH1AA"))
-        Parameters.parOperators = "OH1AA OH2BB OH3CC"
+        Parameters.parOperators = "OH1AA OH2BB"
         SendLog(Frm.ContestLogToolStripMenuItem1)
         Assert.StartsWith("E,", ELog("OH1AA"))
     End Sub
