@@ -1,7 +1,7 @@
 Imports zalsalio
 
 ''' <summary>
-''' One test a job of Naval Logger (shared/JOBS.md L1-L16, L19-L24), each from the user's input.
+''' One test a job of Naval Logger, each from the user's input.
 ''' </summary>
 Public Class JobTests
     Inherits ProgramTest
@@ -15,7 +15,7 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub L01_FirstStartCreatesDatabaseAndOpensOnParameters()
+    Public Sub FirstStartCreatesDatabaseAndOpensOnParameters()
         Assert.True(File.Exists(Folder & "Naval Logger.mdb"))
         Dim conn = CreateConnection(strConnectCommand)
         conn.Open()
@@ -32,7 +32,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L02_StationParametersStayOverRestart()
+    Public Sub StationParametersStayOverRestart()
         Frm.TextBox7.Text = "Street 1"
         Frm.TextBox8.Text = "OH1AB OH2CD"
         Frm.RadioButton2.Checked = True
@@ -48,7 +48,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L03_MemberNumberSetsClass()
+    Public Sub MemberNumberSetsClass()
         Frm.TextBox5.Text = "MI123"
         Raise(Frm.TextBox5, "OnLostFocus", EventArgs.Empty)
         Assert.StartsWith("Class A", Frm.ComboBox1.Text)
@@ -66,7 +66,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L04_LoggedQsoIsStoredCountedAndRefusedTwice()
+    Public Sub LoggedQsoIsStoredCountedAndRefusedTwice()
         SaveStation("OH1AB")
         Assert.Empty(LogQso("OH2XY", "MI12"))
         Assert.Empty(LogQso("OH3ZZ", "005", "40", "SSB"))
@@ -90,7 +90,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L05_EditedQsoIsSavedIntoItsRow()
+    Public Sub EditedQsoIsSavedIntoItsRow()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005")
@@ -110,7 +110,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L06_DeletedQsoIsBackedUpAndGone()
+    Public Sub DeletedQsoIsBackedUpAndGone()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005")
@@ -124,7 +124,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L07_SearchModeListsMatchingCallsigns()
+    Public Sub SearchModeListsMatchingCallsigns()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005")
@@ -135,7 +135,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L08_MemberLookupOffersReferences()
+    Public Sub MemberLookupOffersReferences()
         SaveStation("OH1AB")
         UpdateWithSQL("INSERT INTO members (Callsign, Reference, Name, Pref, Suff) VALUES ('OH2XY', 'MI12', 'Pekka', 'MI', 12)")
         UpdateWithSQL("INSERT INTO members (Callsign, Reference, Name, Pref, Suff) VALUES ('OH2XY', 'FN7', 'Pekka', 'FN', 7)")
@@ -152,7 +152,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L09_CabrilloLogIsWritten()
+    Public Sub CabrilloLogIsWritten()
         Frm.TextBox7.Text = "Testikatu 5" & vbLf & "00100 Helsinki"
         SaveStation("OH1AB", "MI123")
         LogQso("OH2XY", "MI12")
@@ -164,7 +164,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L10_AdifFileIsWritten()
+    Public Sub AdifFileIsWritten()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12", "20", "SSB")
         ChooseFile(Frm.WriteADIFFileToolStripMenuItem, Folder & "out.adi")
@@ -175,7 +175,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L11_CabrilloLogReplacesTheLog()
+    Public Sub CabrilloLogReplacesTheLog()
         SaveStation("OH1AB")
         LogQso("OH9Z", "001")
         File.WriteAllLines(Folder & "in.cbr", {"START-OF-LOG: 3.0", "CALLSIGN: OH7CB", "NAME: Ann Other", "MEMBER-NRO: MI77", "CLASS-INFO: A",
@@ -190,7 +190,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L12_AdifLogReplacesTheLog()
+    Public Sub AdifLogReplacesTheLog()
         SaveStation("OH1AB")
         LogQso("OH9Z", "001")
         File.WriteAllText(Folder & "in.adi", "Exported" & vbLf & "<EOH>" & vbLf &
@@ -205,7 +205,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L13_BackupIsADatedCopy()
+    Public Sub BackupIsADatedCopy()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         Using d As New Dialogs()
@@ -217,7 +217,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L14_RestoredBackupBecomesTheLog()
+    Public Sub RestoredBackupBecomesTheLog()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         Using New Dialogs()
@@ -233,7 +233,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L15_EmptiedLogStartsSerialsAgain()
+    Public Sub EmptiedLogStartsSerialsAgain()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005")
@@ -250,7 +250,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L16_QsoTableGoesToClipboard()
+    Public Sub QsoTableGoesToClipboard()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH3ZZ", "005")
@@ -264,7 +264,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L19_MultipliersListTheCountedCalls()
+    Public Sub MultipliersListTheCountedCalls()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12")
         LogQso("OH2XY", "MI12", "40")
@@ -287,7 +287,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L20_RealTimeClockFollowsUtc()
+    Public Sub RealTimeClockFollowsUtc()
         Frm.ChkRealTime.Checked = True
         Frm.DateTimePicker1.Value = New Date(2020, 1, 1)
         Frm.Timer1.Start()
@@ -304,7 +304,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L21_AboutShowsVersionAndTracesSystem()
+    Public Sub AboutShowsVersionAndTracesSystem()
         Dim traced = Function() File.ReadAllLines(Folder & "Naval Logger.log").Count(Function(l) l.EndsWith("**System Information**"))
         Dim before = traced()
         Using d As New Dialogs()
@@ -316,14 +316,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L22_HelpHandsTheInstructionsToTheBrowser()
+    Public Sub HelpHandsTheInstructionsToTheBrowser()
         File.Delete(Record)
         Frm.HelpToolStripMenuItem.PerformClick()
         Assert.Equal("xdg-open https://www.navallogger.example/navalloggerinstructions.htm", Opened("xdg-open https://www.navallogger.example/navalloggerinstructions.htm"))
     End Sub
 
     <Fact>
-    Public Sub L23_OpenFolderHandsTheProgramFolderToExplorer()
+    Public Sub OpenFolderHandsTheProgramFolderToExplorer()
         File.Delete(Record)
         Frm.OpenFolderToolStripMenuItem1.PerformClick()
         Dim strFolder = Path.GetDirectoryName(Application.ExecutablePath)
@@ -331,7 +331,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub L24_CloseEndsTheProgramAndARestartKeepsSerialBandAndMode()
+    Public Sub CloseEndsTheProgramAndARestartKeepsSerialBandAndMode()
         SaveStation("OH1AB")
         LogQso("OH2XY", "MI12", "40", "SSB")
         Using d As New Dialogs()

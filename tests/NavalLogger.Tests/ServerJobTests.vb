@@ -38,7 +38,7 @@ Public Class ServerJobTests
     End Function
 
     <Fact>
-    Public Sub L17_MemberListIsReadFromTheServer()
+    Public Sub MemberListIsReadFromTheServer()
         SaveStation("OH1AB")
         Assert.True(Frm.UpdateMemberlistToolStripMenuItem.Available)
         Using d As New Dialogs()
@@ -63,7 +63,7 @@ Public Class ServerJobTests
     End Sub
 
     <Fact>
-    Public Sub L17_FirstTickOffersTheMemberListUntilItIsCurrent()
+    Public Sub FirstTickOffersTheMemberListUntilItIsCurrent()
         Assert.Equal({"Update Memberlist: Memberlist needs updating!", "Update: Updated successfull!" & vbLf}, Ticks(DialogResult.Yes))
         Assert.Equal(5, FcnGetValue(Of Integer)("SELECT COUNT(*) FROM members"))
         Restart()
@@ -91,7 +91,7 @@ Public Class ServerJobTests
     End Sub
 
     <Fact>
-    Public Sub L18_ContestLogAndCheckLogLandOnTheServer()
+    Public Sub ContestLogAndCheckLogLandOnTheServer()
         Frm.TextBox7.Text = "1 O'Brien Street"
         SaveStation("OH1AB")
         Parameters.parName = "John O'Brien"

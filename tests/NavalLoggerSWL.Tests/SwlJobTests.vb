@@ -1,13 +1,13 @@
 Imports zalsalio
 
 ''' <summary>
-''' One test a job of Naval Logger SWL (shared/JOBS.md S1-S10, S13, S14), each from the user's input.
+''' One test a job of Naval Logger SWL, each from the user's input.
 ''' </summary>
 Public Class SwlJobTests
     Inherits SwlTest
 
     <Fact>
-    Public Sub S01_FirstStartCreatesSwlDatabaseAndOpensOnParameters()
+    Public Sub FirstStartCreatesSwlDatabaseAndOpensOnParameters()
         Assert.True(File.Exists(Folder & "Naval Logger SWL.mdb"))
         Dim conn = CreateConnection(strConnectCommand)
         conn.Open()
@@ -23,7 +23,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S02_StationParametersStayOverRestart()
+    Public Sub StationParametersStayOverRestart()
         SaveStation("OH2SWL")
         Frm.Dispose()
         Parameters = New ClsParameters
@@ -34,7 +34,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S03_HeardQsoIsStoredCountedAndRefused()
+    Public Sub HeardQsoIsStoredCountedAndRefused()
         SaveStation("OH2SWL")
         Assert.Empty(LogQso("OH1AA", "MI12", "OH3BB", "005"))
         Assert.Empty(LogQso("OH5DD", "123", "OH6EE", "", "40", "SSB"))
@@ -51,7 +51,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S03_EnterAndTabLeadThroughBothStations()
+    Public Sub EnterAndTabLeadThroughBothStations()
         SaveStation("OH2SWL")
         Frm.Activate()
         Frm.TextBox1.Text = "OH1AA"
@@ -69,7 +69,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S04_EditThenDeleteQsoFromGrid()
+    Public Sub EditThenDeleteQsoFromGrid()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "005")
         LogQso("OH5DD", "123", "OH6EE", "456")
@@ -96,7 +96,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S05_SearchModeListsEitherStationContainingText()
+    Public Sub SearchModeListsEitherStationContainingText()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "005")
         LogQso("OH5DD", "123", "OH6EE", "456")
@@ -110,7 +110,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S06_MemberLookupForBothStations()
+    Public Sub MemberLookupForBothStations()
         For Each member In {"OH1AA,MI12,1", "OH1AA,MI99,2", "OH3BB,RN7,3", "OH3BB,RN8,4"}
             Dim f = member.Split(","c)
             UpdateWithSQL("INSERT INTO members (Callsign, Reference, Pref, Suff) VALUES ('" & f(0) & "', '" & f(1) & "', 'OH', " & f(2) & ")")
@@ -132,7 +132,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S07_WriteCabrilloAsksCallsignThenWritesFileThatReadsBackWithItsPoints()
+    Public Sub WriteCabrilloAsksCallsignThenWritesFileThatReadsBackWithItsPoints()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "RN7")
         LogQso("F5CCC", "MA77", "I2DDD", "012")
@@ -152,7 +152,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S08_OpenCabrilloReplacesLogAndStation()
+    Public Sub OpenCabrilloReplacesLogAndStation()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "RN7")
         File.WriteAllLines(Folder & "import.cbr", {"START-OF-LOG: 3.0", "CALLSIGN:OH9IMP", "MEMBER-NRO:YO44", "NAME:Imp Orter", "ADDRESS:Road 2", "EMAIL:imp@example.com",
@@ -171,7 +171,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S09_BackupRestoreAndEmptyLog()
+    Public Sub BackupRestoreAndEmptyLog()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "RN7")
         Using d As New Dialogs()
@@ -199,7 +199,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S10_CopyQsoTablePutsRowsOnClipboard()
+    Public Sub CopyQsoTablePutsRowsOnClipboard()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "RN7")
         LogQso("OH5DD", "123", "OH6EE", "456")
@@ -217,7 +217,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S13_MultipliersWindowListsCountedPairs()
+    Public Sub MultipliersWindowListsCountedPairs()
         SaveStation("OH2SWL")
         LogQso("OH1AA", "MI12", "OH3BB", "RN7")
         LogQso("OH1AA", "MI12", "OH5DD", "005", "40")
@@ -233,7 +233,7 @@ Public Class SwlJobTests
     End Sub
 
     <Fact>
-    Public Sub S14_ClockAboutFolderHelpAndClose()
+    Public Sub ClockAboutFolderHelpAndClose()
         Frm.ChkRealTime.Checked = True
         Frm.DateTimePicker1.Value = New Date(2020, 1, 1)
         Using d As New Dialogs(DialogResult.No)

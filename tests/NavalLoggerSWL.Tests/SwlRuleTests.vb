@@ -12,7 +12,7 @@ Public Class SwlRuleTests
         Assert.Equal(10, FcnPointsSWL("001", "rn7"))
         Assert.Equal(10, FcnPointsSWL("YO44", "CA1"))
         Assert.Equal(1, FcnPointsSWL("001", "XX9"))
-        ' A blank message still scores here; SubSaveQso sets such a QSO to 0 (S03).
+        ' A blank message still scores here; SubSaveQso sets such a QSO to 0.
         Assert.Equal(10, FcnPointsSWL("MI12", ""))
         Assert.Equal(1, FcnPointsSWL("", ""))
     End Sub

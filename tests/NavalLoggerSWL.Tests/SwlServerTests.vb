@@ -18,7 +18,7 @@ Public Class SwlServerTests
     End Function
 
     <Fact>
-    Public Sub S11_MemberListIsReadFromTheServer()
+    Public Sub MemberListIsReadFromTheServer()
         Using d As New Dialogs(DialogResult.Yes)
             Frm.Timer1.Start()
             Dialogs.Pump(3)
@@ -36,7 +36,7 @@ Public Class SwlServerTests
     End Sub
 
     <Fact>
-    Public Sub S12_ContestLogAndCheckLogLandOnTheServer()
+    Public Sub ContestLogAndCheckLogLandOnTheServer()
         SaveStation("OH2SWL")
         Parameters.parName = "Sam O'Brien"
         Parameters.parAddress = "1 O'Brien Street"
