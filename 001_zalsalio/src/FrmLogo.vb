@@ -387,7 +387,6 @@ Public Class FrmLogo
         Dim strRec As String = CboRec.Text
         Dim strBand As String = CboBand.Text
         Dim intPoints As Integer = FcnPoints(TextBox2.Text)
-        Dim strCallsign As String = TextBox1.Text
         Dim sqlcommand As String = ""
         LogTrace("UTC format " & UTCTime)
         ' lngEditMode above 0 is the id of the qsos row being edited, and 0 means a new row. qBand
@@ -490,8 +489,8 @@ errorExit:
         tbl.Columns.Add(bmCol10)
 
 
-        Dim d1 As IDbConnection = CreateConnection(strConnectCommand)
-        Dim d2 As OleDb.OleDbDataReader
+        Dim conn As IDbConnection = CreateConnection(strConnectCommand)
+        Dim reader As OleDb.OleDbDataReader
         Dim strAddingSearch As String = ""
         If TextBox1.Text <> "" And CheckBox1.Checked = True Then
 
@@ -500,30 +499,27 @@ errorExit:
         End If
 
 
-        d1.Open()
+        conn.Open()
         ' Newest QSOs first. In Search Mode only callsigns containing the typed text are listed.
-        d2 = ExecuteReader("SELECT * FROM qsos " & strAddingSearch & " order by qDate Desc", d1)
-        While d2.Read()
+        reader = ExecuteReader("SELECT * FROM qsos " & strAddingSearch & " order by qDate Desc", conn)
+        While reader.Read()
             Dim dr As DataRow = tbl.NewRow()
-            dr("Id") = d2("Id")
-            dr("Callsign") = GetValueOrDefault(Of String)(d2, "qCallsign")
-            dr("Date") = FcnUTC(GetValueOrDefault(Of Date)(d2, "qDate"))
-            dr("Band") = GetValueOrDefault(Of String)(d2, "qBand")
-            dr("Mode") = GetValueOrDefault(Of String)(d2, "qMode")
-            dr("Sent") = GetValueOrDefault(Of String)(d2, "qSent")
-            dr("MsgOut") = GetValueOrDefault(Of String)(d2, "qMsgOut")
-            dr("Received") = GetValueOrDefault(Of String)(d2, "qReceived")
-            dr("MsgIn") = GetValueOrDefault(Of String)(d2, "qMsgIn")
-            dr("Points") = GetValueOrDefault(Of Long)(d2, "qPoints")
+            dr("Id") = reader("Id")
+            dr("Callsign") = GetValueOrDefault(Of String)(reader, "qCallsign")
+            dr("Date") = FcnUTC(GetValueOrDefault(Of Date)(reader, "qDate"))
+            dr("Band") = GetValueOrDefault(Of String)(reader, "qBand")
+            dr("Mode") = GetValueOrDefault(Of String)(reader, "qMode")
+            dr("Sent") = GetValueOrDefault(Of String)(reader, "qSent")
+            dr("MsgOut") = GetValueOrDefault(Of String)(reader, "qMsgOut")
+            dr("Received") = GetValueOrDefault(Of String)(reader, "qReceived")
+            dr("MsgIn") = GetValueOrDefault(Of String)(reader, "qMsgIn")
+            dr("Points") = GetValueOrDefault(Of Long)(reader, "qPoints")
 
             tbl.Rows.Add(dr)
         End While
 
-        d2.Close()
-        d1.Close()
-
-        Dim PaddingOne As Padding
-        PaddingOne = New Padding(10, 0, 0, 0)
+        reader.Close()
+        conn.Close()
 
         With DataGridView1
             .DataSource = tbl
@@ -536,7 +532,7 @@ errorExit:
                 .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
                 .HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
 
-                .DefaultCellStyle.Padding = PaddingOne
+                .DefaultCellStyle.Padding = New Padding(10, 0, 0, 0)
             End With
             With .Columns("Date")
                 .Width = 110
@@ -652,24 +648,24 @@ errorExit:
         ListGridViewing()
     End Sub
     ''' <summary>
-    ''' With blnMessage True the missing-field prompts are skipped. The Enter key in TextBox1 uses
+    ''' With blnNoMessages True the missing-field prompts are skipped. The Enter key in TextBox1 uses
     ''' this so a half-filled line moves focus without a message box.
     ''' </summary>
-    Private Sub SubWriteQso(Optional blnMessage As Boolean = False)
+    Private Sub SubWriteQso(Optional blnNoMessages As Boolean = False)
         If TextBox2.Text = "" And TextBox1.Text = "" Then
-            If blnMessage = False Then MsgBox("Callsign and Message needed", MsgBoxStyle.Exclamation, "Check Message")
+            If blnNoMessages = False Then MsgBox("Callsign and Message needed", MsgBoxStyle.Exclamation, "Check Message")
             TextBox1.Focus()
             Exit Sub
         End If
 
         If TextBox2.Text = "" Then
-            If blnMessage = False Then MsgBox("Message needed", MsgBoxStyle.Exclamation, "Check Message")
+            If blnNoMessages = False Then MsgBox("Message needed", MsgBoxStyle.Exclamation, "Check Message")
             TextBox2.Focus()
             Exit Sub
         End If
 
         If TextBox1.Text = "" Then
-            If blnMessage = False Then MsgBox("Callsign needed", MsgBoxStyle.Exclamation, "Check Callsign")
+            If blnNoMessages = False Then MsgBox("Callsign needed", MsgBoxStyle.Exclamation, "Check Callsign")
             TextBox1.Focus()
 
             Exit Sub
@@ -751,9 +747,9 @@ errorExit:
     ''' </summary>
     Private Sub TextBox2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox2.KeyPress
         Select Case e.KeyChar
-            Case Chr(9)
+            Case ControlChars.Tab
                 If TextBox2.Text <> "" Then Button1.Focus()
-            Case Chr(13)
+            Case ControlChars.Cr
                 Button1.Focus()
                 If TextBox2.Text <> "" Then
                     SubWriteQso()
@@ -808,9 +804,9 @@ errorExit:
     ''' </summary>
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress
         Select Case e.KeyChar
-            Case Chr(9)
+            Case ControlChars.Tab
                 Button1.Focus()
-            Case Chr(13)
+            Case ControlChars.Cr
                 Button1.Focus()
                 If TextBox2.Text <> "" Then
 
@@ -825,7 +821,7 @@ errorExit:
                     End If
 
                 End If
-            Case Chr(8)
+            Case ControlChars.Back
                 TextBox2.Text = ""
         End Select
     End Sub
@@ -946,26 +942,26 @@ errorExit:
             str1stRef = ""
             strMemberName = ""
             Dim strReference As String = ""
-            Dim d11 As OleDb.OleDbDataReader
+            Dim reader As OleDb.OleDbDataReader
 
-            Dim d10 As IDbConnection = CreateConnection(strConnectCommand)
-            d10.Open()
-            d11 = ExecuteReader("SELECT * FROM members where Callsign='" & FcnSqlText(strCallsign) & "'", d10)
+            Dim conn As IDbConnection = CreateConnection(strConnectCommand)
+            conn.Open()
+            reader = ExecuteReader("SELECT * FROM members where Callsign='" & FcnSqlText(strCallsign) & "'", conn)
 
-            While d11.Read()
+            While reader.Read()
 
-                strReference = strReference & GetValueOrDefault(Of String)(d11, "Reference")
+                strReference = strReference & GetValueOrDefault(Of String)(reader, "Reference")
                 ' On the first row strReference holds only that row's reference, so str1stRef gets
                 ' the first reference alone.
                 If str1stRef = "" Then str1stRef = strReference
                 strReference = strReference & vbCrLf
-                colref.Add(GetValueOrDefault(Of String)(d11, "Reference"))
-                If strMemberName = "" Then strMemberName = If(GetValueOrDefault(Of String)(d11, "Name"), "")
+                colref.Add(GetValueOrDefault(Of String)(reader, "Reference"))
+                If strMemberName = "" Then strMemberName = If(GetValueOrDefault(Of String)(reader, "Name"), "")
 
             End While
 
-            d11.Close()
-            d10.Close()
+            reader.Close()
+            conn.Close()
             If str1stRef <> "" Then
                 Dim message As String
                 message = FcnFirstMessage(strCallsign)
@@ -1175,9 +1171,7 @@ errorExit:
             ' or no members are loaded. No is the default button.
             If FcnGetValue(Of Date)(sqlCommand) < MembersUpdatedOnServer Or Members.Count = 0 Then
 
-                Dim lMessage As String = "Memberlist needs updating!"
-
-                Dim result = MsgBox(lMessage, vbInformation + vbYesNo + vbDefaultButton2, "Update Memberlist")
+                Dim result = MsgBox("Memberlist needs updating!", vbInformation + vbYesNo + vbDefaultButton2, "Update Memberlist")
 
                 If result = vbYes Then
                     SubUpdateMemberlist()
@@ -1205,7 +1199,7 @@ errorExit:
 
     End Sub
 
-    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseUp
+    Private Sub DataGridView1_CellMouseUp(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseUp
 
         Try
 
@@ -1264,7 +1258,7 @@ errorExit:
     ''' Loads the row into the entry fields for editing. Real Time is switched off so the timer does
     ''' not overwrite the QSO's time.
     ''' </summary>
-    Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
+    Private Sub DataGridView1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
 
         ' A double-click on the column header gives row index -1.
         If e.RowIndex < 0 Then Exit Sub
@@ -1401,7 +1395,7 @@ errorExit:
     ''' Same checks as the contest log. Both passing paths send with type 1.
     ''' </summary>
     Private Sub ForCheckLogOnlyToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ForCheckLogOnlyToolStripMenuItem.Click
-        Dim lintTest As Integer
+        Dim intCheckLog As Integer
 
         If IsItValidEmailAddress(Parameters.parEmail) = False Then
             MsgBox("Verify your email address in the parameters", MsgBoxStyle.Critical, "Missing E-Mail address")
@@ -1411,11 +1405,11 @@ errorExit:
 
 
         If FcnCheckAllowTest() Then
-            lintTest = 1
+            intCheckLog = 1
         Else
             If FcnCheckQsosDateTimes() Then
 
-                lintTest = 1
+                intCheckLog = 1
             Else
 
                 MsgBox("Some Qsos times outside of Contest, Check Your Qsos", MsgBoxStyle.Critical, "Check again")
@@ -1424,7 +1418,7 @@ errorExit:
             End If
         End If
 
-        SendOwnLog(lintTest)
+        SendOwnLog(intCheckLog)
 
     End Sub
 
