@@ -175,7 +175,7 @@ Partial Public Class FrmLogo
         Select Case e.KeyChar
             ' Tab or Enter goes to Button1 once a message is present. Otherwise it goes to the
             ' message field.
-            Case ChrW(9), ChrW(13)
+            Case ControlChars.Tab, ControlChars.Cr
                 ' Handle the Tab key press event
                 If TextBox3.Text <> "" Then
                     Button1.Focus()
@@ -189,7 +189,7 @@ Partial Public Class FrmLogo
 
     Private Sub TextBox3_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox3.KeyPress
         Select Case e.KeyChar
-            Case ChrW(9), ChrW(13)
+            Case ControlChars.Tab, ControlChars.Cr
                 ' Handle the Tab key press event
                 If TextBox3.Text <> "" Then
                     Button1.Focus()
@@ -213,12 +213,12 @@ Partial Public Class FrmLogo
     End Sub
 
     Private Sub Label37_Click(sender As Object, e As EventArgs) Handles Label37.Click
-        Dim str1stRef As String
+        Dim strFirstMessage As String
         ' Cycling needs at least two stored references and a non-empty message field.
         If colref.Count <= 1 Then Return
         If TextBox2.Text = "" Then Return
-        str1stRef = FcnFirstMessageSWL(TextBox1.Text) & ""
-        If str1stRef = "" Then
+        strFirstMessage = FcnFirstMessageSWL(TextBox1.Text) & ""
+        If strFirstMessage = "" Then
             ' Without a stored message for the callsign, colref is walked from its last entry
             ' back. The first entry that differs from the current text is shown and removed, so
             ' repeated clicks step through the collection.
@@ -230,7 +230,7 @@ Partial Public Class FrmLogo
                 End If
             Next
         Else
-            TextBox2.Text = str1stRef
+            TextBox2.Text = strFirstMessage
         End If
 
     End Sub
@@ -275,11 +275,11 @@ Partial Public Class FrmLogo
     End Function
 
     Private Sub Label15_Click(sender As Object, e As EventArgs) Handles Label15.Click
-        Dim str1stRef As String
+        Dim strFirstMessage As String
         If colref.Count <= 1 Then Return
         If TextBox3.Text = "" Then Return
-        str1stRef = FcnFirstMessageSWL(TextBox10.Text) & ""
-        If str1stRef = "" Then
+        strFirstMessage = FcnFirstMessageSWL(TextBox10.Text) & ""
+        If strFirstMessage = "" Then
             For intCounter = colref.Count To 1 Step -1
                 If colref(intCounter) <> TextBox3.Text Then
                     TextBox3.Text = colref(intCounter)
@@ -288,13 +288,13 @@ Partial Public Class FrmLogo
                 End If
             Next
         Else
-            TextBox3.Text = str1stRef
+            TextBox3.Text = strFirstMessage
         End If
     End Sub
 
     Sub SendOwnLogX(Optional CheckLog As Integer = 0)
         Dim oSend As New ClsStation
-        Dim BD As IDbConnection = Nothing
+        Dim cnn As IDbConnection = Nothing
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -312,7 +312,7 @@ Partial Public Class FrmLogo
             oSend.lContest = "NAVAL"
             oSend.lName = Parameters.parName
             oSend.lDuplicates = ""
-            oSend.lOperators = Chr(34)
+            oSend.lOperators = ControlChars.Quote
             oSend.lPower = ""
             oSend.lMode = ""
             oSend.lQSos = FcnTotalQsos1()
@@ -351,11 +351,11 @@ Partial Public Class FrmLogo
             oSend.lPoints = CountOnePointQsos() + (10 * CountTenPointQsos())
             oSend.lMultiplayers = FcnCountSWLMultiplayers()
 
-            BD = CreateConnection(strConnectCommand)
-            BD.Open()
+            cnn = CreateConnection(strConnectCommand)
+            cnn.Open()
             ' Ordering by qDate makes iQso number the QSOs in time order, starting at 1. Each item
             ' must be added before Item(iQso) can be filled.
-            Dim cmdT = New OleDbCommand("SELECT * FROM Qsos order by qDate", BD)
+            Dim cmdT = New OleDbCommand("SELECT * FROM Qsos order by qDate", cnn)
             Dim readerT As OleDbDataReader = cmdT.ExecuteReader()
             Dim iQso As Integer = 0
             While readerT.Read()
@@ -384,7 +384,7 @@ Partial Public Class FrmLogo
                 End With
             End While
             readerT.Close()
-            BD.Close()
+            cnn.Close()
 
             oSend.SubSaveLogToServerSWL()
 
@@ -403,7 +403,7 @@ Partial Public Class FrmLogo
         Finally
 
             ' Closing the connection also ends its reader when a read failed.
-            If BD IsNot Nothing Then BD.Close()
+            If cnn IsNot Nothing Then cnn.Close()
             Cursor.Current = Cursors.Default
 
         End Try

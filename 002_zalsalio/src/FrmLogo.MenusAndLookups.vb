@@ -10,10 +10,10 @@ Partial Public Class FrmLogo
     ''------------------------------------------------------------------------------------------------
     Private Sub EmptyLogToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EmptyLogToolStripMenuItem.Click
 
-        Dim x1 As DialogResult = MsgBox("Warning: Deleting all records from the 'qsos' table. Proceed?",
+        Dim answer As DialogResult = MsgBox("Warning: Deleting all records from the 'qsos' table. Proceed?",
                                             MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Deleting All")
 
-        If x1 = DialogResult.Yes Then
+        If answer = DialogResult.Yes Then
             ' Backup first, then delete; reversing them would back up an empty table.
             SubMakeBackup(False)
             UpdateWithSQL("DELETE FROM qsos", False)
@@ -33,7 +33,7 @@ Partial Public Class FrmLogo
 
         Select Case Asc(e.KeyChar)
             ' Tab and Enter leave the message box only when it holds text.
-            Case 9, 13
+            Case Keys.Tab, Keys.Enter
                 If TextBox2.Text <> "" Then
                     TextBox10.Focus()
                 End If
@@ -45,7 +45,6 @@ Partial Public Class FrmLogo
 
         Dim email As String = "contact@swl-logger.example"
         Dim website As String = "https://www.swl-logger.example/naval.html"
-        Dim strProvider As String = BasDataTools.strProvider
         Dim strMyVersion As String
 
         If Bln64bit Then
@@ -55,7 +54,7 @@ Partial Public Class FrmLogo
         End If
 
         Dim donateInfo As String = "The program is a gift from XX9ABC"
-        Dim ver As String = String.Format("Version: {0}{1}" & vbCrLf & "Email: {2}{1}" & vbCrLf & "Website: {3}{1}" & vbCrLf & "{4}{1}" & vbCrLf & "{5}",
+        Dim message As String = String.Format("Version: {0}{1}" & vbCrLf & "Email: {2}{1}" & vbCrLf & "Website: {3}{1}" & vbCrLf & "{4}{1}" & vbCrLf & "{5}",
                                           strMyVersion,
                                           vbCrLf,
                                           email,
@@ -63,7 +62,7 @@ Partial Public Class FrmLogo
                                           strProvider,
                                          donateInfo)
 
-        MessageBox.Show(ver,
+        MessageBox.Show(message,
                         "Naval Contest Logger",
                         MessageBoxButtons.OK,
                         MessageBoxIcon.Information)
@@ -119,9 +118,9 @@ Partial Public Class FrmLogo
 
             ' Tab always moves on to the second station. Enter first visits the message box if it
             ' is empty.
-            Case 9
+            Case Keys.Tab
                 TextBox10.Focus()
-            Case 13
+            Case Keys.Enter
                 If TextBox2.Text = "" Then
                     TextBox2.Focus()
                 Else
@@ -130,7 +129,7 @@ Partial Public Class FrmLogo
 
             ' Backspace clears the message, since it belonged to the callsign being edited. The
             ' key itself is not suppressed.
-            Case 8
+            Case Keys.Back
                 TextBox2.Text = ""
 
         End Select
@@ -183,26 +182,26 @@ Partial Public Class FrmLogo
     End Sub
 
     Function FcnReferenceListFromCall(ByVal strCallsign As String,
-                                      Optional Station1 As Integer = 0) As String
+                                      Optional intStation As Integer = 0) As String
         Try
             ' Blank callsigns and callsigns shorter than 3 characters return "" without touching
             ' colref or the first-reference variables.
             If Trim(strCallsign) = "" Or Len(strCallsign) < 3 Then Return ""
 
-            Dim strTemp As String
+            Dim strReferences As String
 
             colref = Nothing
             colref = New Collection
 
-            ' Station1 = 0 fills str1stRef and any other value fills str2stRef. Only the chosen
+            ' intStation = 0 fills str1stRef and any other value fills str2stRef. Only the chosen
             ' one is reset.
-            If Station1 = 0 Then
+            If intStation = 0 Then
                 str1stRef = ""
             Else
                 str2stRef = ""
             End If
 
-            strTemp = ""
+            strReferences = ""
 
             Dim objReader As OleDbDataReader
             Dim condbAll As IDbConnection = CreateConnection(strConnectCommand)
@@ -212,17 +211,17 @@ Partial Public Class FrmLogo
             objReader = ExecuteReader("SELECT * FROM members where Callsign='" & strCallsign.Replace("'", "''") & "'", condbAll)
 
             While objReader.Read
-                strTemp &= GetValueOrDefault(Of String)(objReader, "Reference")
+                strReferences &= GetValueOrDefault(Of String)(objReader, "Reference")
 
-                If Station1 = 0 Then
-                    ' strTemp is captured before its line break is appended, so this holds the
+                If intStation = 0 Then
+                    ' strReferences is captured before its line break is appended, so this holds the
                     ' first reference alone. Rows "123" and "456" return "123"+CRLF+"456"+CRLF
                     ' with "123" as first reference.
-                    If str1stRef = "" Then str1stRef = strTemp
-                    strTemp &= vbCrLf
+                    If str1stRef = "" Then str1stRef = strReferences
+                    strReferences &= vbCrLf
                 Else
-                    If str2stRef = "" Then str2stRef = strTemp
-                    strTemp &= vbCrLf
+                    If str2stRef = "" Then str2stRef = strReferences
+                    strReferences &= vbCrLf
                 End If
 
                 colref.Add(GetValueOrDefault(Of String)(objReader, "Reference"))
@@ -233,7 +232,7 @@ Partial Public Class FrmLogo
 
             ' A non-empty FcnFirstMessageSWL result replaces the first reference, and only when a
             ' reference was found.
-            If Station1 = 0 Then
+            If intStation = 0 Then
                 If str1stRef <> "" Then
                     Dim strMsg As String = FcnFirstMessageSWL(strCallsign)
                     If strMsg <> "" Then
@@ -250,7 +249,7 @@ Partial Public Class FrmLogo
                 End If
             End If
 
-            Return strTemp
+            Return strReferences
         Catch ex As Exception
             ' Any failure returns "", which callers show as "N/A".
             Return ""
@@ -337,32 +336,30 @@ Partial Public Class FrmLogo
 
         Cursor.Current = Cursors.WaitCursor
 
-        Dim ClsStation1 As ClsStation = New ClsStation
+        Dim station As ClsStation = New ClsStation
 
-        SubReadCabrilloToLoggerY(ClsStation1, strFilename)
+        SubReadCabrilloToLoggerY(station, strFilename)
 
-        TextBox4.Text = ClsStation1.lCallsign
-        TextBox5.Text = ClsStation1.lReference
-        TextBox6.Text = ClsStation1.lName
-        TextBox7.Text = ClsStation1.lAddress
-        TextBox9.Text = ClsStation1.lEmail
+        TextBox4.Text = station.lCallsign
+        TextBox5.Text = station.lReference
+        TextBox6.Text = station.lName
+        TextBox7.Text = station.lAddress
+        TextBox9.Text = station.lEmail
 
-        ClsStation1 = Nothing
+        station = Nothing
 
         Cursor.Current = Cursors.Default
     End Sub
 
-    Sub SubReadCabrilloToLoggerY(ClsStation As ClsStation, strFilename As String)
+    Sub SubReadCabrilloToLoggerY(station As ClsStation, strFilename As String)
 
         Cursor.Current = Cursors.WaitCursor
 
         Try
 
-            Dim iCounter2 As Integer = 0
-
             Using sr As System.IO.StreamReader = New System.IO.StreamReader(strFilename)
 
-                With ClsStation
+                With station
                     While sr.EndOfStream = False
                         Dim strData As String = sr.ReadLine ' Read String data from the line (row).
                         If Len(Trim(strData)) > 0 Then
@@ -371,66 +368,66 @@ Partial Public Class FrmLogo
                             ' soapbox text matches no case below and is ignored.
                             strData = strData.Replace("SOAPBOX:", "")
 
-                            Dim strData2() As String = strData.Split(CChar(":"))  ' Split the data using your delimiter(s) (comma, space, period, etc.). You can have as many as u need.
+                            Dim strParts() As String = strData.Split(":"c)  ' Split the data using your delimiter(s) (comma, space, period, etc.). You can have as many as u need.
                             ColLineData = Nothing
                             ColLineData = New Collection
 
                             ' Keys are matched upper-cased and trimmed. CATEGORY, and any key
                             ' containing ADDRESS or CLASS, is folded into one case before the
                             ' Select.
-                            Dim strClass1 As String = Trim(UCase(strData2(0)))
+                            Dim strKey As String = Trim(UCase(strParts(0)))
 
-                            If strClass1 = "CATEGORY" Then
-                                strClass1 = "CLASS"
+                            If strKey = "CATEGORY" Then
+                                strKey = "CLASS"
                             End If
 
-                            If strClass1.Contains("ADDRESS") Then
-                                strClass1 = "ADDRESS"
+                            If strKey.Contains("ADDRESS") Then
+                                strKey = "ADDRESS"
                             End If
 
-                            If strClass1.Contains("CLASS") Then
-                                strClass1 = "CLASS"
+                            If strKey.Contains("CLASS") Then
+                                strKey = "CLASS"
                             End If
 
-                            ' Apart from CONTEST, every case reads strData2(1). A matching key
+                            ' Apart from CONTEST, every case reads strParts(1). A matching key
                             ' line with no colon throws and ends the import.
-                            Select Case strClass1
+                            Select Case strKey
 
                                 Case "CONTEST"
                                     .lContest = "NAVAL"
                                 Case "CALLSIGN"
-                                    .lCallsign = Trim(strData2(1))
+                                    .lCallsign = Trim(strParts(1))
                                 Case "MEMBER-NRO"
-                                    .lReference = Trim(strData2(1))
+                                    .lReference = Trim(strParts(1))
                                 Case "CLASS"
                                     ' The class is always set to "D" whatever the file says;
                                     ' fcnClassInfo shows D as the SWL class.
                                     .lClass = "D"
                                 Case "DUPLICATES"
-                                    .lDuplicates = Trim(strData2(1))
+                                    .lDuplicates = Trim(strParts(1))
                                 Case "OPERATORS"
-                                    .lOperators = Trim(strData2(1))
+                                    .lOperators = Trim(strParts(1))
                                 Case "NAME"
-                                    .lName = Trim(strData2(1))
+                                    .lName = Trim(strParts(1))
                                 Case "ADDRESS"
                                     ' Each ADDRESS line is appended with its own line break, so
                                     ' multi-line addresses accumulate.
-                                    .lAddress = .lAddress & Trim(strData2(1)) & vbCrLf
+                                    .lAddress = .lAddress & Trim(strParts(1)) & vbCrLf
                                 Case "EMAIL", "E-MAIL"
-                                    .lEmail = Trim(strData2(1))
+                                    .lEmail = Trim(strParts(1))
                                 Case "QSO"
 
                                     ' Tabs and runs of whitespace collapse to single spaces, so
                                     ' the Split below yields one token per field.
-                                    strData2(1) = System.Text.RegularExpressions.Regex.Replace(strData2(1).Replace(vbTab, " "), "\s+", " ").Trim
-                                    Dim arrElement() As String = Trim((strData2(1))).Split(CChar(" "))
-                                    Dim iElementCount As Integer = UBound(arrElement)
+                                    strParts(1) = System.Text.RegularExpressions.Regex.Replace(strParts(1).Replace(vbTab, " "), "\s+", " ").Trim
+                                    Dim arrElement() As String = Trim((strParts(1))).Split(" "c)
+                                    Dim intLastIndex As Integer = UBound(arrElement)
 
                                     ' Only lines with at least 11 tokens (UBound 10 or more) are
                                     ' trimmed. A "1" or "10" at index 5 is dropped first, then the
                                     ' same test runs on index 6 of the shortened list. So a
                                     ' 12-token line can lose two tokens and end with 10.
-                                    If Not iElementCount < 10 Then
+                                    If Not intLastIndex < 10 Then
                                         Dim chosenList As List(Of String) = arrElement.ToList()
 
                                         ' Poistetaan Not:
@@ -500,9 +497,9 @@ Partial Public Class FrmLogo
             End Using
 
             ' The log is saved only after the whole file parsed without an exception.
-            ClsStation.lFilename = strFilename
+            station.lFilename = strFilename
 
-            ClsStation.SubSaveLogtoLoggerSwl()
+            station.SubSaveLogtoLoggerSwl()
 
         Catch ex As Exception
             Dim currentMethod As String = MethodBase.GetCurrentMethod().Name
@@ -570,11 +567,10 @@ Partial Public Class FrmLogo
             If (FcnGetValue(Of Date)(strSQL) < MembersUpdatedOnServer) Or Members.Count = 0 Then
                 LogError(Err, "MemberUpdate " & FcnGetValue(Of Date)(strSQL) & "<" & MembersUpdatedOnServer &
                          "/" & Members.Count)
-                Dim answ1 As Integer
-                Dim strMsg1 As String = "Memberlist needs updating!"
-                answ1 = MsgBox(strMsg1,
+                Dim answer As Integer
+                answer = MsgBox("Memberlist needs updating!",
                 MsgBoxStyle.Information + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Update Memberlist")
-                If answ1 = vbYes Then SubUpdateMemberlist()
+                If answer = vbYes Then SubUpdateMemberlist()
             End If
 
         Catch ex As Exception
@@ -603,7 +599,7 @@ Partial Public Class FrmLogo
 
     Public selectedRowIndex As Integer
 
-    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseUp
+    Private Sub DataGridView1_CellMouseUp(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseUp
 
         Try
 
@@ -626,11 +622,11 @@ Partial Public Class FrmLogo
 
                 Case MouseButtons.Right
 
-                    Dim x1 As DialogResult = MsgBox("Warning: Deleting this " & strStation & " qso from the 'qsos' table. " &
+                    Dim answer As DialogResult = MsgBox("Warning: Deleting this " & strStation & " qso from the 'qsos' table. " &
                                             "Proceed?",
                                             MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Deleting Qso")
 
-                    If x1 = DialogResult.Yes Then
+                    If answer = DialogResult.Yes Then
                         SubMakeBackup(False)
                         ' lngEditMode is a Long, so only digits are concatenated into the
                         ' statement.
@@ -655,7 +651,7 @@ Partial Public Class FrmLogo
         End Try
     End Sub
 
-    Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
+    Private Sub DataGridView1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
         ' A double-click on the column header gives row index -1.
         If e.RowIndex < 0 Then Exit Sub
         Dim selectedCellRow = DataGridView1.Rows(e.RowIndex)

@@ -318,7 +318,6 @@ Partial Public Class FrmLogo
         Dim strRSTRec As String = CboRec.Text
         Dim strBand As String = CboBand.Text
         Dim iPoints As Integer = FcnPointsSWL(TextBox2.Text, TextBox3.Text)
-        Dim strStation As String = TextBox1.Text
         Dim strSQL As String = ""
 
         ' A blank message on either side scores zero, whatever FcnPointsSWL returned. SubWriteQso
@@ -388,9 +387,7 @@ Partial Public Class FrmLogo
             lngEditMode = 0
 
         Catch ex As Exception
-            Dim lngErrornumero As Integer = Err().Number
-
-            Select Case (lngErrornumero)
+            Select Case Err().Number
                 ' -2147467259 is 0x80004005. A save failing with this number is shown as a
                 ' duplicate; every failure is logged with the full SQL.
                 Case -2147467259
@@ -468,17 +465,17 @@ Partial Public Class FrmLogo
         dt.Columns.Add(cPoints)
 
         Dim cnn As IDbConnection = CreateConnection(strConnectCommand)
-        Dim strStationNro As String = ""
+        Dim strWhere As String = ""
 
         ' The filter matches the typed text anywhere in either callsign, e.g. typing "AB" also
         ' lists contacts of stations containing AB.
         If TextBox1.Text <> "" And CheckBox1.Checked Then
-            strStationNro = " WHERE qCallsign1 LIKE '%" & FcnSqlText(TextBox1.Text) & "%' or qCallsign2 LIKE '%" & FcnSqlText(TextBox1.Text) & "%' "
+            strWhere = " WHERE qCallsign1 LIKE '%" & FcnSqlText(TextBox1.Text) & "%' or qCallsign2 LIKE '%" & FcnSqlText(TextBox1.Text) & "%' "
         End If
 
         cnn.Open()
         ' Newest contacts are listed first.
-        Dim dr As OleDbDataReader = ExecuteReader("SELECT * FROM qsos " & strStationNro & " order by qDate Desc", cnn)
+        Dim dr As OleDbDataReader = ExecuteReader("SELECT * FROM qsos " & strWhere & " order by qDate Desc", cnn)
 
         While dr.Read()
             Dim row As DataRow = dt.NewRow()
@@ -557,7 +554,7 @@ Partial Public Class FrmLogo
             ' calls changes which column fills the spare width.
             .Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         End With
-        strStationNro = ""
+        strWhere = ""
         Me.ResumeLayout()
     End Sub
 
@@ -612,40 +609,40 @@ Partial Public Class FrmLogo
     ''' callsigns must differ, then each field is checked alone. The callsign comparison is
     ''' case-sensitive.
     ''' </summary>
-    Private Sub SubWriteQso(Optional ByVal blnMessage As Boolean = False)
+    Private Sub SubWriteQso(Optional ByVal blnNoMessages As Boolean = False)
 
-        ' blnMessage will not popout messages when true
+        ' blnNoMessages will not popout messages when true
 
         If TextBox2.Text = "" And TextBox1.Text = "" Then
-            If blnMessage = False Then MsgBox("Callsign and Message needed", vbExclamation, "Check Message")
+            If blnNoMessages = False Then MsgBox("Callsign and Message needed", vbExclamation, "Check Message")
             TextBox1.Focus()
             Return
         End If
         If TextBox3.Text = "" And TextBox10.Text = "" Then
-            If blnMessage = False Then MsgBox("Callsign and Message needed", vbExclamation, "Check Message")
+            If blnNoMessages = False Then MsgBox("Callsign and Message needed", vbExclamation, "Check Message")
             TextBox10.Focus()
             Return
         End If
         ' Runs before the single-field checks, so two empty callsigns cannot reach it; both-empty
         ' cases return earlier.
         If TextBox1.Text = TextBox10.Text Then
-            If blnMessage = False Then MsgBox("Stations must have different Callsigns", vbExclamation, "Check Station")
+            If blnNoMessages = False Then MsgBox("Stations must have different Callsigns", vbExclamation, "Check Station")
             TextBox10.Focus()
             Return
         End If
 
         If TextBox2.Text = "" Then
-            If blnMessage = False Then MsgBox("Message needed", vbExclamation, "Check Message")
+            If blnNoMessages = False Then MsgBox("Message needed", vbExclamation, "Check Message")
             TextBox2.Focus()
             Return
         End If
         If TextBox1.Text = "" Then
-            If blnMessage = False Then MsgBox("Callsign needed", vbExclamation, "Check Callsign")
+            If blnNoMessages = False Then MsgBox("Callsign needed", vbExclamation, "Check Callsign")
             TextBox1.Focus()
             Return
         End If
         If TextBox10.Text = "" Then
-            If blnMessage = False Then MsgBox("Callsign needed", vbExclamation, "Check Callsign")
+            If blnNoMessages = False Then MsgBox("Callsign needed", vbExclamation, "Check Callsign")
             TextBox10.Focus()
             Return
         End If
