@@ -72,11 +72,11 @@ Module BasCommonTools
     End Function
 
     ' Formatoi UTC-aikaleiman nykyiseen kulttuuriin
-    Public Function FcnUTC(ByVal strData As Object) As String
+    Public Function FcnUTC(ByVal dateValue As Object) As String
 
         ' The pattern drops seconds and uses the culture separators, e.g. dd.MM.yyyy HH:mm where
         ' the separators are '.' and ':'.
-        Return Format(strData, "dd" + dateSeparator + "MM" + dateSeparator + "yyyy" + " " + "HH" + timeSeparator + "mm")
+        Return Format(dateValue, "dd" + dateSeparator + "MM" + dateSeparator + "yyyy" + " " + "HH" + timeSeparator + "mm")
 
     End Function
 
@@ -214,18 +214,16 @@ Module BasCommonTools
 
 
     ' Palauttaa annetun päivämäärän SQL-kelpoisessa muodossa
-    Public Function FcnSQLPvm(ByVal x As Object) As String
-        If Not IsDate(x) Then
+    Public Function FcnSQLPvm(ByVal dateValue As Object) As String
+        If Not IsDate(dateValue) Then
             ' Anything IsDate rejects, including Nothing, gets 1 January 1900 in the same form.
             Return "#1900/01/01#"
         End If
-        Dim d As Date = CDate(x)
+        Dim d As Date = CDate(dateValue)
 
         ' The time part is dropped and the year is not padded. Month and day are always two
         ' digits, e.g. #yyyy/03/05#.
-        Dim y As String = "#" & d.Year & "/" & d.Month.ToString("00") & "/" & d.Day.ToString("00") & "#"
-
-        Return y
+        Return "#" & d.Year & "/" & d.Month.ToString("00") & "/" & d.Day.ToString("00") & "#"
 
     End Function
 

@@ -54,10 +54,10 @@ Module BasDataTools
     Public Sub CheckSystemCompatibility(isNewMode As Boolean)
         ' IntPtr.Size reflects the bitness of the running process, not of Windows. A 32-bit
         ' process on 64-bit Windows gets 4 and skips the check.
-        Dim Is64BitOs As Boolean = (IntPtr.Size = 8)
+        Dim is64BitProcess As Boolean = (IntPtr.Size = 8)
 
         ' If running as a 64-bit process in new mode
-        If Is64BitOs And isNewMode Then
+        If is64BitProcess And isNewMode Then
             ' Check if the ACE provider is registered
             If Not IsProviderAvailable("Microsoft.ACE.OLEDB.12.0") Then
                 Dim msg = "64-bit ACE Provider is not installed on this system." & vbCrLf & vbCrLf &
@@ -80,7 +80,7 @@ Module BasDataTools
             Using keyLoad = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(providerName)
                 If keyLoad IsNot Nothing Then Return True
             End Using
-            Using keyClsid = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("CLSID\" & providerName)
+            Using keyClsid = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(clsidPath)
                 If keyClsid IsNot Nothing Then Return True
             End Using
             Return False
@@ -144,11 +144,8 @@ Module BasDataTools
     ''' <returns>Byte-taulukko, joka sisältää tiedoston sisällön.</returns>
     Public Function ReadFileBytes(ByVal filePath As String) As Byte()
         Try
-            ' Lue tiedoston sisältö tavuina
-            Dim fileBytes As Byte() = File.ReadAllBytes(filePath)
-
-            ' Palauta byte-taulukko
-            Return fileBytes
+            ' Lue tiedoston sisältö tavuina ja palauta byte-taulukko
+            Return File.ReadAllBytes(filePath)
 
         Catch ex As Exception
             ' Näytä virheilmoitus
@@ -424,8 +421,6 @@ Module BasDataTools
 
     Public Sub SubMakeBackupFin(Optional ByVal Viesti As Boolean = False)
         Try
-            Dim strMoldDatabase As String
-            strMoldDatabase = strAppFolder & strDatabase
 
             ' strAppFolder and strSecurityFolder are concatenated directly, so both must end with
             ' a path separator. Dots replace colons in the time because colons are not allowed in
@@ -433,7 +428,7 @@ Module BasDataTools
             FileCopy(strAppFolder & strDatabase, strSecurityFolder & "Varmuuskopio " & Format(Now, "dd.MM.yyyy HH.mm.ss ") & strDatabase)
 
             If Viesti Then
-                MsgBox("Varmuuskopio luotu onnistuneesti!", MsgBoxStyle.Information, CStr("Varmuuskopio"))
+                MsgBox("Varmuuskopio luotu onnistuneesti!", MsgBoxStyle.Information, "Varmuuskopio")
             End If
 
         Catch ex As Exception
@@ -449,17 +444,14 @@ Module BasDataTools
         End Try
     End Sub
 
-    Public Sub SubMakeBackup(Optional ByVal strMessage As Boolean = False)
+    Public Sub SubMakeBackup(Optional ByVal blnMessage As Boolean = False)
         Try
-            Dim strMoldDatabase As String
-            strMoldDatabase = strAppFolder & strDatabase
-
 
             ' The name follows the same pattern as the Finnish variant, with an English prefix.
             FileCopy(strAppFolder & strDatabase, strSecurityFolder & "Backup " & Format(Now, "dd.MM.yyyy HH.mm.ss ") & strDatabase)
 
-            If strMessage Then
-                MsgBox("Backups created successfully!", MsgBoxStyle.Information, CStr("Backup"))
+            If blnMessage Then
+                MsgBox("Backups created successfully!", MsgBoxStyle.Information, "Backup")
             End If
 
         Catch ex As Exception
@@ -730,8 +722,7 @@ Module BasDataTools
         Dim timeStr As String = savedTimestamp.ToString("yyyyMMddHHmmss")
 
         ' Järjestys: AIKA + HAKU + TEKSTI
-        Dim combinedString As String = timeStr & "|" & cleanKeywords & "|" & cleanRtf
-        Return combinedString
+        Return timeStr & "|" & cleanKeywords & "|" & cleanRtf
     End Function
 
     ''' <summary>

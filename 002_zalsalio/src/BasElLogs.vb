@@ -28,7 +28,7 @@ Module BasElLogs
             Dim docmd As New SqlCommand(strELogs, Sconn)
 
             Dim dataReader As SqlDataReader = docmd.ExecuteReader()
-            Dim uu As Integer = 0
+            Dim logCount As Integer = 0
             Dim lngIds As New List(Of Long)
             While dataReader.Read()
                 lngIds.Add(GetValueOrDefault(Of Long)(dataReader, "Id"))
@@ -72,7 +72,7 @@ Module BasElLogs
                 End If
 
                 BasNavy.WriteCabrilloFromElog(st)
-                uu += 1
+                logCount += 1
             End While
             dataReader.Close()
             ' This runs only after the reader is closed, because a connection cannot run another
@@ -84,7 +84,7 @@ Module BasElLogs
                 cmdReaded.ExecuteNonQuery()
             Next
 
-            MsgBox("E-Logs Downloaded Successfull!" & vbLf, 64, "E-Logs")
+            MsgBox("E-Logs Downloaded Successfull!" & vbLf, MsgBoxStyle.Information, "E-Logs")
 
         Catch ex As Exception
             Dim currentMethodName As String = Reflection.MethodBase.GetCurrentMethod().Name
@@ -92,7 +92,7 @@ Module BasElLogs
             LogError(Err, "Error in metod " & currentMethodName & ": " & ex.Message)
             Dim strMessage As String
             strMessage = "Error " & vbLf & Err.Number & vbLf & Err.Description & vbLf & Err.HelpFile & vbLf & Err.HelpContext
-            MsgBox(strMessage, 48, "Reading EL-Logs")
+            MsgBox(strMessage, MsgBoxStyle.Exclamation, "Reading EL-Logs")
         Finally
             ' Runs on success and on error, so the connection is closed and the wait cursor is
             ' cleared.
@@ -113,9 +113,9 @@ Module BasElLogs
             Sconn.Open()
 
             Dim strCallsign As String = Station.lCallsign
-            Dim strELogs As String = "SELECT * FROM EQsos where qLogKey=@qLogKey order by qDate"
+            Dim strEQsos As String = "SELECT * FROM EQsos where qLogKey=@qLogKey order by qDate"
 
-            Dim docmd As New SqlCommand(strELogs, Sconn)
+            Dim docmd As New SqlCommand(strEQsos, Sconn)
             ' A Nothing callsign becomes "" so the parameter always carries a value.
             docmd.Parameters.AddWithValue("@qLogKey", If(strCallsign, ""))
 
@@ -164,12 +164,12 @@ Module BasElLogs
         Try
             Using Sconn As New SqlConnection(connectionStringSQL)
                 Sconn.Open()
-                Dim docmd2 As New SqlCommand("SELECT * FROM ELogs where readed=0", Sconn)
-                Dim dataReader2 As SqlDataReader = docmd2.ExecuteReader()
-                While dataReader2.Read()
+                Dim command As New SqlCommand("SELECT * FROM ELogs where readed=0", Sconn)
+                Dim dataReader As SqlDataReader = command.ExecuteReader()
+                While dataReader.Read()
                     intCont += 1
                 End While
-                dataReader2.Close()
+                dataReader.Close()
                 Sconn.Close()
                 Return intCont
             End Using
@@ -189,12 +189,12 @@ Module BasElLogs
         Try
             Using Sconn As New SqlConnection(connectionStringSQL)
                 Sconn.Open()
-                Dim docmd2 As New SqlCommand("SELECT * FROM ELogReplys", Sconn)
-                Dim dataReader2 As SqlDataReader = docmd2.ExecuteReader()
-                While dataReader2.Read()
+                Dim command As New SqlCommand("SELECT * FROM ELogReplys", Sconn)
+                Dim dataReader As SqlDataReader = command.ExecuteReader()
+                While dataReader.Read()
                     intCont += 1
                 End While
-                dataReader2.Close()
+                dataReader.Close()
                 Sconn.Close()
                 Return intCont
             End Using
@@ -217,8 +217,8 @@ Module BasElLogs
         Try
             Using Sconn As New SqlConnection(connectionStringSQL)
                 Sconn.Open()
-                Dim DoCmd2 As New SqlCommand("SELECT lCallsign,lEmail FROM ELogs where lel<2", Sconn)
-                Dim dataReader As SqlDataReader = DoCmd2.ExecuteReader()
+                Dim selectCommand As New SqlCommand("SELECT lCallsign,lEmail FROM ELogs where lel<2", Sconn)
+                Dim dataReader As SqlDataReader = selectCommand.ExecuteReader()
                 While dataReader.Read()
                     Dim strCallsign As String = dataReader.GetString(dataReader.GetOrdinal("lCallsign"))
                     ' A NULL address reads as "", which is not valid, so that row is passed by.
@@ -232,13 +232,13 @@ Module BasElLogs
                             Sconn2.Open()
                             ' The update matches by callsign, so every row with that callsign is
                             ' marked as answered.
-                            Dim DoCmd3 As New SqlCommand("UPDATE ELogs set lel=2 where lCallsign=@lCallsign", Sconn2)
-                            DoCmd3.Parameters.AddWithValue("@lCallsign", strCallsign)
-                            DoCmd3.ExecuteNonQuery()
+                            Dim updateCommand As New SqlCommand("UPDATE ELogs set lel=2 where lCallsign=@lCallsign", Sconn2)
+                            updateCommand.Parameters.AddWithValue("@lCallsign", strCallsign)
+                            updateCommand.ExecuteNonQuery()
 
-                            Dim DoCmd4 As New SqlCommand("insert into ELogReplys (station) values (@station)", Sconn2)
-                            DoCmd4.Parameters.AddWithValue("@station", strCallsign)
-                            DoCmd4.ExecuteNonQuery()
+                            Dim insertCommand As New SqlCommand("insert into ELogReplys (station) values (@station)", Sconn2)
+                            insertCommand.Parameters.AddWithValue("@station", strCallsign)
+                            insertCommand.ExecuteNonQuery()
                         End Using
                     End If
                 End While

@@ -47,12 +47,12 @@ Module BasLogTools
     ''' The first argument is late bound and must have Number and Description members, as Err does.
     ''' blnNoLogwriting stops only error lines, not traces.
     ''' </summary>
-    Public Sub LogError(errorMessage As Object, strSanoma As String)
+    Public Sub LogError(errObject As Object, strSanoma As String)
         If blnNoLogwriting Then
             Exit Sub
         End If
         Dim logFilePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strLogfile)
-        Dim errore As String = "Nro " & errorMessage.Number & " " & errorMessage.Description & "/" & strSanoma
+        Dim errore As String = "Nro " & errObject.Number & " " & errObject.Description & "/" & strSanoma
         ' Append mode creates the file when it does not exist.
         Using writer As New StreamWriter(logFilePath, True)
             Dim timestamp As String = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")
