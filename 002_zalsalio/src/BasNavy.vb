@@ -114,12 +114,12 @@ Module BasNavy
                 .lQSos = FcnTotalQsos()
                 .lEmail = Parameters.parEmail
                 .lFilename = Parameters.parCallsign & " E-Log"
-                .lEl = CInt("1")
+                .lEl = 1
 
                 .lCheckLog = CheckLog
                 .lReference = Parameters.parMemberNro
                 ' Tarkistetaan onko asema ollut operaattorina
-                Dim ReadValue As Boolean = False
+                Dim blnMultiOperator As Boolean = False
 
                 ' Two or more space-separated operator entries (UBound > 0) mark a
                 ' multi-operator entry. Example: "A B" gives UBound 1 and counts, while "A" gives
@@ -127,12 +127,12 @@ Module BasNavy
                 ' count as a single word.
                 Dim words As String() = Trim(.lOperators).Split(New Char() {" "c})
                 If UBound(words) > 0 Then
-                    ReadValue = True
+                    blnMultiOperator = True
                 End If
 
                 ' The literal text MULTI-OP also marks a multi-operator entry, in any letter case.
                 If UCase(.lOperators) = "MULTI-OP" Then
-                    ReadValue = True
+                    blnMultiOperator = True
 
                 End If
 
@@ -175,7 +175,7 @@ Module BasNavy
                 End If
 
                 ' E is assigned last, so a multi-operator entry overrides A, B, C and F.
-                If ReadValue Then
+                If blnMultiOperator Then
                     .lClass = "E"
                 End If
 
@@ -204,7 +204,7 @@ Module BasNavy
                 ' Rows get the keys 1, 2, 3 and so on in date order, and each row is filled
                 ' straight away through the same key.
                 ClsStation.Add(i)
-                With ClsStation(CType(i, Object))
+                With ClsStation(i)
                     .qStation = Parameters.parCallsign
                     .qLogKey = Parameters.parCallsign
                     ' qWdate (yyyy-MM-dd) and qUtc (HHmm) are both derived from the single qDate
@@ -227,17 +227,17 @@ Module BasNavy
             conn.Close()
 
             ClsStation.SubSaveLogToServer()
-            Dim sb As String
+            Dim strMessage As String
             ' When AllowReply is set, the user is told to expect a confirmation mail.
             If AllowReply = 0 Then
 
 
-                sb = String.Format("E-Log Updated Successfull!")
+                strMessage = "E-Log Updated Successfull!"
             Else
-                sb = String.Format("E-Log Updated Successfull!" & vbNewLine & vbNewLine &
-               "You will receive an email confirmation.")
+                strMessage = "E-Log Updated Successfull!" & vbNewLine & vbNewLine &
+               "You will receive an email confirmation."
             End If
-            MsgBox(sb & vbLf, vbInformation, "E-log")
+            MsgBox(strMessage & vbLf, vbInformation, "E-log")
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
@@ -648,9 +648,9 @@ Module BasNavy
 
         Dim files As String() = Directory.GetFiles(Folder)
 
-        For Each File As String In files
-            ColLokit.Add(Path.GetFileName(File))
-        Next File
+        For Each strFile As String In files
+            ColLokit.Add(Path.GetFileName(strFile))
+        Next strFile
 
     End Sub
 
@@ -710,9 +710,9 @@ Module BasNavy
             If Not Integer.TryParse(strReference.Substring(2), intSuff) Then Return 0
 
             For i As Integer = 1 To Members.Count
-                If Members(CObj(i)).Callsign = strCallSign AndAlso
-                   Members(CObj(i)).Pref = strPref AndAlso
-                   Members(CObj(i)).Suff = intSuff Then
+                If Members(i).Callsign = strCallSign AndAlso
+                   Members(i).Pref = strPref AndAlso
+                   Members(i).Suff = intSuff Then
                     Return 1
                 End If
             Next i
@@ -741,7 +741,7 @@ Module BasNavy
             Dim intSuff As Integer = CInt(Right(strReference, Len(strReference) - 2))
 
             For i = 1 To Members.Count
-                If Members(CObj(i)).Callsign = strCallSign And Members(CObj(i)).Pref = strPref And Members(CObj(i)).Suff = intSuff Then
+                If Members(i).Callsign = strCallSign And Members(i).Pref = strPref And Members(i).Suff = intSuff Then
                     Return 1
                 End If
             Next i
@@ -796,7 +796,7 @@ Module BasNavy
 
         Try
             Dim strCall1 As String
-            Dim strReference1 As String = ""
+            Dim strCallList As String = ""
 
             '  Luodaan tietolähde
             Dim rs As IDataReader
@@ -813,18 +813,18 @@ Module BasNavy
 
             While rs.Read
                 strCall1 = GetValueOrDefault(Of String)(rs, "Callsign")
-                strReference1 = strReference1 & " " & strCall1 & ","
+                strCallList = strCallList & " " & strCall1 & ","
             End While
             ' Suljetaan tietokantayhteys
             rs.Close()
             conn.Close()
-            If strReference1 <> "" Then
-                If strReference1.EndsWith(",") Then
-                    strReference1 = strReference1.Substring(0, strReference1.Length - 1)
+            If strCallList <> "" Then
+                If strCallList.EndsWith(",") Then
+                    strCallList = strCallList.Substring(0, strCallList.Length - 1)
                 End If
             End If
 
-            FcnCallListReferenceOld = Trim(strReference1)
+            FcnCallListReferenceOld = Trim(strCallList)
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
@@ -894,7 +894,7 @@ Module BasNavy
 
         Dim strReference As String
         Dim blnSame As Boolean
-        Dim strCall As String
+        Dim strNote As String
 
         If Trim(strCallsign) = "" Then
             Return ""
@@ -919,11 +919,11 @@ Module BasNavy
                 rs.Close()
                 conn.Close()
                 If Trim(strReference) <> "" And blnSame = False Then
-                    strCall = "(" & strCallsign & "=" & Trim(strReference) & " in Memberlist )"
+                    strNote = "(" & strCallsign & "=" & Trim(strReference) & " in Memberlist )"
                 Else
-                    strCall = ""
+                    strNote = ""
                 End If
-                FcnReferenceFromCall = strCall
+                FcnReferenceFromCall = strNote
             Catch ex As Exception
                 Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
                 LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
@@ -941,7 +941,7 @@ Module BasNavy
 
 
         Dim strReference As String
-        Dim strCall As String
+        Dim strNote As String
 
         If Trim(strCallsign) = "" Then
             Return ""
@@ -965,11 +965,11 @@ Module BasNavy
                 rs.Close()
                 conn.Close()
                 If Trim(strReference) <> "" Then
-                    strCall = "(" & strCallsign & "=" & Trim(strReference) & " in Memberlist )"
+                    strNote = "(" & strCallsign & "=" & Trim(strReference) & " in Memberlist )"
                 Else
-                    strCall = ""
+                    strNote = ""
                 End If
-                FcnReferenceFromCall2 = strCall
+                FcnReferenceFromCall2 = strNote
             Catch ex As Exception
                 Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
                 LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
@@ -1027,18 +1027,18 @@ Module BasNavy
     ''' lMultiplayers stores the raw count, which can be 0.
     ''' </summary>
     Public Sub ReCalculatePoints(ByVal strStation As String)
-        Dim lngOneQsos As Long
+        Dim lngPoints As Long
         Dim lngMultis As Long
         Dim lngQsosPointsMultiplied As Long
 
 
-        lngOneQsos = FcnGetValue(Of Long)("Select Sum(qpoint) from qsos where qLogKey='" & Replace(strStation, "'", "''") & "'")
+        lngPoints = FcnGetValue(Of Long)("Select Sum(qpoint) from qsos where qLogKey='" & Replace(strStation, "'", "''") & "'")
 
         lngMultis = GetRowCount("Select Count(*) FROM (Select DISTINCT qCallsign FROM Qsos WHERE qPoint = 10 And qLogkey = '" & Replace(strStation, "'", "''") & "')")
 
-        lngQsosPointsMultiplied = Math.Max(lngMultis, 1) * lngOneQsos
+        lngQsosPointsMultiplied = Math.Max(lngMultis, 1) * lngPoints
 
-        Dim strSql As String = "Update logs set lMultiplayers=" & CStr(lngMultis) & ",lPoints=" & CStr(lngOneQsos) & ",lScoretotal=" & CStr(lngQsosPointsMultiplied) & " where lCallsign='" & Replace(strStation, "'", "''") & "'"
+        Dim strSql As String = "Update logs set lMultiplayers=" & CStr(lngMultis) & ",lPoints=" & CStr(lngPoints) & ",lScoretotal=" & CStr(lngQsosPointsMultiplied) & " where lCallsign='" & Replace(strStation, "'", "''") & "'"
 
         BasDataTools.UpdateWithSQL(strSql, False)
 
@@ -1089,17 +1089,17 @@ Module BasNavy
     ''' 1. Distinct 10-point callsigns are counted by grouping.
     ''' </summary>
     Public Sub ReCalculatePointsSWL(ByVal strStation As String)
-        Dim lngOneQsos As Long
+        Dim lngPoints As Long
         Dim lngMultis As Long
         Dim lngQsosPointsMultiplied As Long
 
-        lngOneQsos = FcnGetValue(Of Long)("Select Sum(qpoint) from qsos where qLogKey='" & Replace(strStation, "'", "''") & "'")
+        lngPoints = FcnGetValue(Of Long)("Select Sum(qpoint) from qsos where qLogKey='" & Replace(strStation, "'", "''") & "'")
 
         lngMultis = GetRowCountOld("Select qCallsign from Qsos Where qPoint=10 and qlogkey='" & Replace(strStation, "'", "''") & "' group by qCallsign")
 
-        lngQsosPointsMultiplied = Math.Max(lngMultis, 1) * lngOneQsos
+        lngQsosPointsMultiplied = Math.Max(lngMultis, 1) * lngPoints
 
-        Dim strSql As String = "Update logs set lMultiplayers=" & CStr(lngMultis) & ",lPoints=" & CStr(lngOneQsos) & ",lScoretotal=" & CStr(lngQsosPointsMultiplied) & " where lCallsign='" & Replace(strStation, "'", "''") & "'"
+        Dim strSql As String = "Update logs set lMultiplayers=" & CStr(lngMultis) & ",lPoints=" & CStr(lngPoints) & ",lScoretotal=" & CStr(lngQsosPointsMultiplied) & " where lCallsign='" & Replace(strStation, "'", "''") & "'"
 
         UpdateWithSQL(strSql, False)
 
@@ -1147,9 +1147,9 @@ Module BasNavy
         Dim myRegEx As New Regex("<(.+?):(\d+)>([^<]+)")
         Dim QsoActive As Boolean = False
 
-        Dim call1 As String = ""
-        Dim msg1 As String = ""
-        Dim readOK As Boolean = True
+        Dim strStationCall As String = ""
+        Dim strLogReference As String = ""
+        Dim blnNoSentExchange As Boolean = True
 
         Try
             ClsStation = Nothing
@@ -1166,7 +1166,7 @@ Module BasNavy
                     ' every field read, while in the one-field-per-line layout only the first
                     ' field on each line is read.
                     If strLine.EndsWith("<EOR>") Then
-                        Dim matches = myRegEx.Match(line)
+                        Dim fieldMatch = myRegEx.Match(line)
 
                         ' QsoActive makes sure only one row is added per record, even when its
                         ' fields span several lines. It resets after each <EOR> line.
@@ -1176,17 +1176,17 @@ Module BasNavy
                             QsoActive = True
                         End If
 
-                        While (matches.Success)
-                            Dim value As String = matches.Groups(1).Value
-                            Dim length As Integer = Integer.Parse(matches.Groups(2).Value)
+                        While (fieldMatch.Success)
+                            Dim fieldName As String = fieldMatch.Groups(1).Value
+                            Dim length As Integer = Integer.Parse(fieldMatch.Groups(2).Value)
 
                             ' A declared length longer than the text before the next "<" makes
                             ' Substring throw, and the whole file then goes to the failed folder.
-                            Dim dataFromLine As String = matches.Groups(3).Value.Substring(0, length)
+                            Dim dataFromLine As String = fieldMatch.Groups(3).Value.Substring(0, length)
 
-                            Select Case UCase(value)
+                            Select Case UCase(fieldName)
                                 Case "STATION_CALLSIGN"
-                                    call1 = dataFromLine
+                                    strStationCall = dataFromLine
                                     x(x.Count).qStation = dataFromLine
                                 Case "CALL"
                                     x(x.Count).qCallsign = dataFromLine
@@ -1219,12 +1219,12 @@ Module BasNavy
                                     End If
 
                                     x(x.Count).qMessageOut = dataFromLine.Replace(" ", "").ToUpper()
-                                    ' msg1 keeps the first member-style sent exchange as it was
+                                    ' strLogReference keeps the first member-style sent exchange as it was
                                     ' before spaces were removed, so the log reference can differ
-                                    ' in spacing from qMessageOut. readOK turns False on any sent
+                                    ' in spacing from qMessageOut. blnNoSentExchange turns False on any sent
                                     ' exchange, whether member-style or not.
-                                    If FcnMemberMessage(dataFromLine) And msg1 = "" Then msg1 = dataFromLine
-                                    readOK = False
+                                    If FcnMemberMessage(dataFromLine) And strLogReference = "" Then strLogReference = dataFromLine
+                                    blnNoSentExchange = False
 
                                 Case "SRX_STRING", "SRX"
                                     x(x.Count).qMessageIn = dataFromLine
@@ -1233,8 +1233,8 @@ Module BasNavy
                             End Select
 
                             ' Get next match
-                            line = line.Substring(matches.Index + matches.Length)
-                            matches = myRegEx.Match(line)
+                            line = line.Substring(fieldMatch.Index + fieldMatch.Length)
+                            fieldMatch = myRegEx.Match(line)
                         End While
 
                         ' New line -> RESET
@@ -1250,16 +1250,16 @@ Module BasNavy
                             QsoActive = True
                         End If
 
-                        Dim matches = myRegEx.Match(strLine)
+                        Dim fieldMatch = myRegEx.Match(strLine)
 
-                        Dim value As String = matches.Groups(1).Value
+                        Dim fieldName As String = fieldMatch.Groups(1).Value
 
-                        Dim length As Integer = Integer.Parse(matches.Groups(2).Value)
-                        Dim dataFromLine As String = matches.Groups(3).Value.Substring(0, length)
+                        Dim length As Integer = Integer.Parse(fieldMatch.Groups(2).Value)
+                        Dim dataFromLine As String = fieldMatch.Groups(3).Value.Substring(0, length)
 
-                        Select Case UCase(value)
+                        Select Case UCase(fieldName)
                             Case "STATION_CALLSIGN"
-                                call1 = dataFromLine
+                                strStationCall = dataFromLine
                                 x(x.Count).qStation = dataFromLine
 
                             Case "CALL"
@@ -1292,8 +1292,8 @@ Module BasNavy
                                 End If
 
                                 x(x.Count).qMessageOut = dataFromLine.Replace(" ", "").ToUpper()
-                                If FcnMemberMessage(dataFromLine) And msg1 = "" Then msg1 = dataFromLine
-                                readOK = False
+                                If FcnMemberMessage(dataFromLine) And strLogReference = "" Then strLogReference = dataFromLine
+                                blnNoSentExchange = False
 
                             Case "SRX_STRING", "SRX"
                                 x(x.Count).qMessageIn = dataFromLine
@@ -1306,17 +1306,17 @@ Module BasNavy
                 x = Nothing
 
             End Using
-            ' readOK is still True only when no sent-exchange field was read at all.
-            If call1 = "" Or readOK Then
+            ' blnNoSentExchange is still True only when no sent-exchange field was read at all.
+            If strStationCall = "" Or blnNoSentExchange Then
                 SubMoveToFailedFolder(strFilename)
                 Exit Sub
             End If
 
             ' lCallsign is the last STATION_CALLSIGN seen. lReference is the first member-style
             ' sent exchange, or empty if there was none.
-            ClsStation.lCallsign = call1
+            ClsStation.lCallsign = strStationCall
             ClsStation.lFilename = strFilename
-            ClsStation.lReference = msg1
+            ClsStation.lReference = strLogReference
             ClsStation.SubSaveLog()
 
 
@@ -1335,15 +1335,14 @@ Module BasNavy
     ''' case. The log is saved without checking for a callsign or a sent exchange.
     ''' </summary>
     Public Sub SubReadAdif2(ByVal strFilename As String)
-        Dim fn = strFilename
         Dim myRegEx As New Regex("<(.+?):(\d+)>([^<]+)")
         Dim QsoActive As Boolean = False
-        Dim call1 As String = ""
-        Dim msg1 As String = ""
+        Dim strStationCall As String = ""
+        Dim strLogReference As String = ""
         Try
             ClsStation = Nothing
             ClsStation = New ClsStation
-            Using tr As New StreamReader(fn)
+            Using tr As New StreamReader(strFilename)
                 Dim strLine As String
                 Dim x As ClsStation = ClsStation
                 While Not tr.EndOfStream
@@ -1353,19 +1352,19 @@ Module BasNavy
                     ' EndsWith is case-sensitive, so a record ending in lower-case <eor> is
                     ' skipped.
                     If strLine.EndsWith("<EOR>") Then
-                        Dim matches = myRegEx.Match(line)
+                        Dim fieldMatch = myRegEx.Match(line)
 
                         x.Add(x.Count + 1)
 
-                        While (matches.Success)
-                            Dim value As String = matches.Groups(1).Value
-                            Dim length As Integer = Integer.Parse(matches.Groups(2).Value)
+                        While (fieldMatch.Success)
+                            Dim fieldName As String = fieldMatch.Groups(1).Value
+                            Dim length As Integer = Integer.Parse(fieldMatch.Groups(2).Value)
 
-                            Dim dataFromLine As String = matches.Groups(3).Value.Substring(0, length)
+                            Dim dataFromLine As String = fieldMatch.Groups(3).Value.Substring(0, length)
 
-                            Select Case UCase(value)
+                            Select Case UCase(fieldName)
                                 Case "STATION_CALLSIGN"
-                                    call1 = dataFromLine
+                                    strStationCall = dataFromLine
                                     x(x.Count).qStation = dataFromLine
                                 Case "CALL"
                                     x(x.Count).qCallsign = dataFromLine
@@ -1389,7 +1388,7 @@ Module BasNavy
                                 ' are stored unchanged, without the "NN" or space clean-up.
                                 Case "STX_STRING"
                                     x(x.Count).qMessageOut = dataFromLine
-                                    If FcnMemberMessage(dataFromLine) And msg1 = "" Then msg1 = dataFromLine
+                                    If FcnMemberMessage(dataFromLine) And strLogReference = "" Then strLogReference = dataFromLine
                                 Case "SRX_STRING"
                                     x(x.Count).qMessageIn = dataFromLine
 
@@ -1397,8 +1396,8 @@ Module BasNavy
                             End Select
 
                             ' Get next match
-                            line = line.Substring(matches.Index + matches.Length)
-                            matches = myRegEx.Match(line)
+                            line = line.Substring(fieldMatch.Index + fieldMatch.Length)
+                            fieldMatch = myRegEx.Match(line)
                         End While
 
                         ' New line -> RESET
@@ -1412,9 +1411,9 @@ Module BasNavy
                 x = Nothing
 
             End Using
-            ClsStation.lCallsign = call1
+            ClsStation.lCallsign = strStationCall
             ClsStation.lFilename = strFilename
-            ClsStation.lReference = msg1
+            ClsStation.lReference = strLogReference
             ClsStation.SubSaveLog()
 
         Catch ex As Exception
@@ -1441,7 +1440,6 @@ Module BasNavy
         ClsStation = New ClsStation
 
         Try
-            Dim bytPos As Integer = 0
             Dim strFile As String = strAppFolder & "LogsForReading\" & strFilename
 
             Using sr As StreamReader = New StreamReader(strFile)
@@ -1525,12 +1523,12 @@ Module BasNavy
                             Case "EMAIL", "E-MAIL"
                                 x.lEmail = Trim(words(1))
 
-                            Case UCase("QSO")
+                            Case "QSO"
                                 ' Tabs and runs of spaces collapse to single spaces, so the split
                                 ' yields exactly one entry per field.
                                 words(1) = Regex.Replace(words(1).Replace(vbTab, " "), "\s+", " ").Trim()
                                 Dim strDataline As String() = Trim(words(1)).Split(New Char() {" "c})
-                                Dim OperatorRecord As Integer = UBound(strDataline)
+                                Dim intLastField As Integer = UBound(strDataline)
                                 ' --- Lokituen käsittely ---
                                 ' Korjataan vakiorivit (10 kenttää) ja avausriveissä ylimääräiset sarakkeet
 
@@ -1539,7 +1537,7 @@ Module BasNavy
                                     ' or "10" at index 5 is taken as a points column and dropped.
                                     ' lClass must already be set, so the class header has to come
                                     ' before the QSO lines.
-                                    If OperatorRecord >= 10 Then
+                                    If intLastField >= 10 Then
                                         Dim cols = strDataline.ToList()
 
                                         If cols.Count > 5 AndAlso (cols(5) = "1" OrElse cols(5) = "10") Then
@@ -1644,17 +1642,17 @@ Module BasNavy
     ''' UTC must have four characters, the mode must be CW, SSB or PH, and the band as text must be
     ''' one of 80, 40, 20, 15 or 10. Only row 1 is examined.
     ''' </summary>
-    Private Function FcnChkFormat(ByVal Cols As ClsStation) As Boolean
+    Private Function FcnChkFormat(ByVal station As ClsStation) As Boolean
         Dim blnError As Boolean = False
-        Dim ModeCollection As String() = {"CW", "SSB", "PH"}
-        Dim BandCollection As String() = {"80", "40", "20", "15", "10"}
+        Dim ValidModes As String() = {"CW", "SSB", "PH"}
+        Dim ValidBands As String() = {"80", "40", "20", "15", "10"}
 
-        If Left(Cols(CObj(1)).qSnd, 1) <> "5" Then blnError = True
-        If Left(Cols(CObj(1)).qRvd, 1) <> "5" Then blnError = True
-        If Len(Cols(CObj(1)).qUtc) <> 4 Then blnError = True
+        If Left(station(1).qSnd, 1) <> "5" Then blnError = True
+        If Left(station(1).qRvd, 1) <> "5" Then blnError = True
+        If Len(station(1).qUtc) <> 4 Then blnError = True
 
-        If Not ModeCollection.Contains(Cols(CObj(1)).qMode) Then blnError = True
-        If Not BandCollection.Contains(CStr(Cols(CObj(1)).qBand)) Then blnError = True
+        If Not ValidModes.Contains(station(1).qMode) Then blnError = True
+        If Not ValidBands.Contains(CStr(station(1).qBand)) Then blnError = True
 
 
         Return blnError
@@ -1669,7 +1667,6 @@ Module BasNavy
 
         Dim strDate As String
         Dim dtmResult As DateTime
-        Dim strSQLDate As String
         Dim strTime As String = ""
 
         Try
@@ -1729,8 +1726,7 @@ Module BasNavy
             ' This last attempt reads the input as YYYYMMDD, and a failure here propagates to the
             ' caller.
             strDate = ConvertDate(strDateData)
-            strSQLDate = strDate & " " & strTime
-            dtmResult = CDate(strSQLDate)
+            dtmResult = CDate(strDate & " " & strTime)
             Return dtmResult
         End Try
     End Function
@@ -1742,7 +1738,6 @@ Module BasNavy
     Public Function ConDateADIF(ByVal strDateData As String, ByVal strTimeData As String) As DateTime
         Dim strDate As String
         Dim dtmResult As DateTime
-        Dim strSQLDate As String
         Dim strTime As String = ""
 
         Try
@@ -1750,8 +1745,7 @@ Module BasNavy
             strTime = strTimeData
             If Len(strTime) = 3 Then strTime = "0" & strTime
             strTime = Left(strTime, 2) & ":" & Mid(strTime, 3, 2) & ":00"
-            strSQLDate = strDate & " " & strTime
-            dtmResult = CDate(strSQLDate)
+            dtmResult = CDate(strDate & " " & strTime)
             Return dtmResult
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
@@ -1759,8 +1753,7 @@ Module BasNavy
             ' The catch repeats the same conversion after logging, so input that cannot be parsed
             ' still throws to the caller.
             strDate = ConvertDate(strDateData)
-            strSQLDate = strDate & " " & strTime
-            dtmResult = CDate(strSQLDate)
+            dtmResult = CDate(strDate & " " & strTime)
             Return dtmResult
         End Try
     End Function
@@ -1886,9 +1879,9 @@ Module BasNavy
             If ColStationsWithoutReference.Count > 0 Then
 
                 For i = 1 To ColStationsWithoutReference.Count
-                    Dim str As String = FcnOutMessageNro(CStr(ColStationsWithoutReference(i)))
+                    Dim strReference As String = FcnOutMessageNro(CStr(ColStationsWithoutReference(i)))
 
-                    Dim strSql As String = "Update Logs set lReference='" & Replace(str, "'", "''") & "' where lCallsign='" & Replace(CStr(ColStationsWithoutReference(i)), "'", "''") & "'"
+                    Dim strSql As String = "Update Logs set lReference='" & Replace(strReference, "'", "''") & "' where lCallsign='" & Replace(CStr(ColStationsWithoutReference(i)), "'", "''") & "'"
                     BasDataTools.UpdateWithSQL(strSql, False)
 
                 Next i
@@ -1968,8 +1961,7 @@ Module BasNavy
         Try
 
             Dim cmd As New OleDbCommand("SELECT Max(MsgOut) FROM Qsos", conn)
-            Dim newopertor As Integer = CInt(cmd.ExecuteScalar) ' Käytetään ExecuteScalar- metodia koska haemme vain yhden solun arvon tietokannasta.
-            Return newopertor
+            Return CInt(cmd.ExecuteScalar) ' Käytetään ExecuteScalar- metodia koska haemme vain yhden solun arvon tietokannasta.
 
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
@@ -2227,8 +2219,7 @@ Module BasNavy
 
         Try
             Dim cmd As New OleDbCommand("SELECT TOP 1 qMsgIn FROM qsos WHERE qCallsign='" & Replace(strCallsign, "'", "''") & "' group by qMsgIn", conn)
-            Dim result As String = CStr(cmd.ExecuteScalar())
-            Return result
+            Return CStr(cmd.ExecuteScalar())
         Catch ex As Exception
             Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & methodName & ": " & ex.Message)
@@ -2592,8 +2583,8 @@ Module BasNavy
             intSuff = CInt(Right(strReference, Len(strReference) - 2))
             For i = 1 To Members.Count
 
-                If Members(CObj(i)).Pref = strPref And Members(CObj(i)).Suff = intSuff Then
-                    strCall = Members(CObj(i)).Callsign
+                If Members(i).Pref = strPref And Members(i).Suff = intSuff Then
+                    strCall = Members(i).Callsign
                     Exit For
                 End If
 
@@ -2645,16 +2636,16 @@ Module BasNavy
         Dim strCallsign As String = Replace(LogFile.lCallsign, "/", "_")
 
 
-        Dim str As String = Path.Combine(strReadedFolder, LCase(strCallsign) & " E-log" & ".cbr")
+        Dim strFilePath As String = Path.Combine(strReadedFolder, LCase(strCallsign) & " E-log" & ".cbr")
 
         Try
-            If File.Exists(str) Then
+            If File.Exists(strFilePath) Then
                 LogTrace("Deleting old Cabrillo file...")
-                File.Delete(str)
+                File.Delete(strFilePath)
             End If
 
 
-            Using sw As New StreamWriter(str)
+            Using sw As New StreamWriter(strFilePath)
                 sw.WriteLine("START-OF-LOG: 3.0")
                 sw.WriteLine("CONTEST:INTERNATIONAL NAVAL CONTEST")
                 sw.WriteLine("CALLSIGN:" & LogFile.lCallsign)
@@ -2669,16 +2660,16 @@ Module BasNavy
 
                 Dim i As Integer
                 For i = 1 To CInt(LogFile.Count)
-                    Dim qBand As String = CStr(LogFile(CObj(i)).qBand)
-                    Dim qMode As String = LogFile(CObj(i)).qMode
-                    Dim qDate As String = Format(LogFile(CObj(i)).qDate, strDateformat)
-                    Dim qTime As String = Format(LogFile(CObj(i)).qDate, "HHmm")
-                    Dim qStation As String = LogFile(CObj(i)).qStation
-                    Dim qSnd As String = LogFile(CObj(i)).qSnd
-                    Dim qMsgOut As String = LogFile(CObj(i)).qMessageOut
-                    Dim qCallsign As String = LogFile(CObj(i)).qCallsign
-                    Dim qRvd As String = LogFile(CObj(i)).qRvd
-                    Dim qMsgIn As String = LogFile(CObj(i)).qMessageIn
+                    Dim qBand As String = CStr(LogFile(i).qBand)
+                    Dim qMode As String = LogFile(i).qMode
+                    Dim qDate As String = Format(LogFile(i).qDate, strDateformat)
+                    Dim qTime As String = Format(LogFile(i).qDate, "HHmm")
+                    Dim qStation As String = LogFile(i).qStation
+                    Dim qSnd As String = LogFile(i).qSnd
+                    Dim qMsgOut As String = LogFile(i).qMessageOut
+                    Dim qCallsign As String = LogFile(i).qCallsign
+                    Dim qRvd As String = LogFile(i).qRvd
+                    Dim qMsgIn As String = LogFile(i).qMessageIn
 
                     Dim qsoLine As String = "QSO:" & String.Format("{0}{1}{2}{3}{4}{5}{6}{7}{8}{9}", qBand & vbTab, qMode & vbTab, qDate & vbTab, qTime & vbTab, qStation & vbTab, qSnd & vbTab, qMsgOut & vbTab, qCallsign & vbTab, qRvd & vbTab, qMsgIn)
                     sw.WriteLine(qsoLine)
@@ -2836,7 +2827,6 @@ Module BasNavy
 
         Try
 
-            Dim bytPos As Integer = 0
 
             Using sr As StreamReader = New StreamReader(strFilename)
 
@@ -2913,13 +2903,13 @@ Module BasNavy
                                 ' Unlike SubReadCabrillo, the points-column clean-up below applies
                                 ' to every class, not only D. As there, the second test runs on
                                 ' the already shortened list.
-                                Dim OperatorRecord As Integer = UBound(strDataline)
+                                Dim intLastField As Integer = UBound(strDataline)
 
 
                                 ' --- Lokituen käsittely ---
                                 ' Korjataan vakiorivit (10 kenttää) ja avausriveissä ylimääräiset sarakkeet
 
-                                If OperatorRecord >= 10 Then
+                                If intLastField >= 10 Then
                                     Dim cols = strDataline.ToList()
 
 
@@ -2943,23 +2933,23 @@ Module BasNavy
                                 Next i
 
                                 x.Add(x.Count + 1)
-                                x(CObj(x.Count)).BandX(ColLineData(1))
-                                x(CObj(x.Count)).ModeX(ColLineData(2))
-                                x(CObj(x.Count)).qWdate = ColLineData(3)
-                                x(CObj(x.Count)).qUtc = ColLineData(4)
-                                x(CObj(x.Count)).qDate = ConDate(ColLineData(3), ColLineData(4))
-                                x(CObj(x.Count)).qStation = ColLineData(5)
+                                x(x.Count).BandX(ColLineData(1))
+                                x(x.Count).ModeX(ColLineData(2))
+                                x(x.Count).qWdate = ColLineData(3)
+                                x(x.Count).qUtc = ColLineData(4)
+                                x(x.Count).qDate = ConDate(ColLineData(3), ColLineData(4))
+                                x(x.Count).qStation = ColLineData(5)
                                 ' qLogKey comes from the own-call column of each QSO line.
-                                x(CObj(x.Count)).qLogKey = ColLineData(5)
-                                x(CObj(x.Count)).qSnd = ColLineData(6)
-                                x(CObj(x.Count)).qMessageOut = ColLineData(7)
-                                x(CObj(x.Count)).qCallsign = ColLineData(8)
-                                x(CObj(x.Count)).qRvd = ColLineData(9)
+                                x(x.Count).qLogKey = ColLineData(5)
+                                x(x.Count).qSnd = ColLineData(6)
+                                x(x.Count).qMessageOut = ColLineData(7)
+                                x(x.Count).qCallsign = ColLineData(8)
+                                x(x.Count).qRvd = ColLineData(9)
 
                                 ' The received exchange is optional here, and without a tenth
                                 ' field qMessageIn keeps its default.
                                 If ColLineData.Count > 9 Then
-                                    x(CObj(x.Count)).qMessageIn = ColLineData(10)
+                                    x(x.Count).qMessageIn = ColLineData(10)
                                 End If
 
                         End Select
@@ -2996,9 +2986,9 @@ Module BasNavy
         Dim myRegEx As New Regex("<(.+?):(\d+)>([^<]+)")
         Dim QsoActive As Boolean = False
 
-        Dim call1 As String = ""
-        Dim msg1 As String = ""
-        Dim readOK As Boolean = True
+        Dim strStationCall As String = ""
+        Dim strLogReference As String = ""
+        Dim blnNoSentExchange As Boolean = True
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -3015,7 +3005,7 @@ Module BasNavy
                     strLine = UCase(tr.ReadLine())
                     Dim line As String = strLine
                     If strLine.EndsWith("<EOR>") Then
-                        Dim matches = myRegEx.Match(line)
+                        Dim fieldMatch = myRegEx.Match(line)
 
                         If Not QsoActive Then
                             ' Qso found, add new row!
@@ -3023,15 +3013,15 @@ Module BasNavy
                             QsoActive = True
                         End If
 
-                        While (matches.Success)
-                            Dim value As String = matches.Groups(1).Value
-                            Dim length As Integer = Integer.Parse(matches.Groups(2).Value)
+                        While (fieldMatch.Success)
+                            Dim fieldName As String = fieldMatch.Groups(1).Value
+                            Dim length As Integer = Integer.Parse(fieldMatch.Groups(2).Value)
 
-                            Dim dataFromLine As String = matches.Groups(3).Value.Substring(0, length)
+                            Dim dataFromLine As String = fieldMatch.Groups(3).Value.Substring(0, length)
 
-                            Select Case UCase(value)
+                            Select Case UCase(fieldName)
                                 Case "STATION_CALLSIGN"
-                                    call1 = dataFromLine
+                                    strStationCall = dataFromLine
                                     x(x.Count).qStation = dataFromLine
                                     ' qLogKey ties each QSO to the station's log and is taken from
                                     ' the own callsign in the file.
@@ -3067,8 +3057,8 @@ Module BasNavy
                                     End If
 
                                     x(x.Count).qMessageOut = dataFromLine.Replace(" ", "").ToUpper()
-                                    If FcnMemberMessage(dataFromLine) And msg1 = "" Then msg1 = dataFromLine
-                                    readOK = False
+                                    If FcnMemberMessage(dataFromLine) And strLogReference = "" Then strLogReference = dataFromLine
+                                    blnNoSentExchange = False
 
                                 ' The received exchange gets the same "NN" and space clean-up as
                                 ' the sent one, so both are stored in one form.
@@ -3080,8 +3070,8 @@ Module BasNavy
                             End Select
 
                             ' Get next match
-                            line = line.Substring(matches.Index + matches.Length)
-                            matches = myRegEx.Match(line)
+                            line = line.Substring(fieldMatch.Index + fieldMatch.Length)
+                            fieldMatch = myRegEx.Match(line)
                         End While
 
                         ' New line -> RESET
@@ -3095,16 +3085,16 @@ Module BasNavy
                             QsoActive = True
                         End If
 
-                        Dim matches = myRegEx.Match(strLine)
+                        Dim fieldMatch = myRegEx.Match(strLine)
 
-                        Dim value As String = matches.Groups(1).Value
+                        Dim fieldName As String = fieldMatch.Groups(1).Value
 
-                        Dim length As Integer = Integer.Parse(matches.Groups(2).Value)
-                        Dim dataFromLine As String = matches.Groups(3).Value.Substring(0, length)
+                        Dim length As Integer = Integer.Parse(fieldMatch.Groups(2).Value)
+                        Dim dataFromLine As String = fieldMatch.Groups(3).Value.Substring(0, length)
 
-                        Select Case UCase(value)
+                        Select Case UCase(fieldName)
                             Case "STATION_CALLSIGN"
-                                call1 = dataFromLine
+                                strStationCall = dataFromLine
                                 x(x.Count).qStation = dataFromLine
                                 x(x.Count).qLogKey = dataFromLine
 
@@ -3138,8 +3128,8 @@ Module BasNavy
                                 End If
 
                                 x(x.Count).qMessageOut = dataFromLine.Replace(" ", "").ToUpper()
-                                If FcnMemberMessage(dataFromLine) And msg1 = "" Then msg1 = dataFromLine
-                                readOK = False
+                                If FcnMemberMessage(dataFromLine) And strLogReference = "" Then strLogReference = dataFromLine
+                                blnNoSentExchange = False
                             Case "SRX_STRING", "SRX"
                                 If dataFromLine.StartsWith("NN") Then
                                     dataFromLine = dataFromLine.Substring(2)
@@ -3156,8 +3146,8 @@ Module BasNavy
             End Using
             ' lReference is the first member-style sent exchange, kept as it was before spaces
             ' were removed.
-            logStation.lCallsign = call1
-            logStation.lReference = msg1
+            logStation.lCallsign = strStationCall
+            logStation.lReference = strLogReference
             logStation.SubSaveLogtoLogger()
 
 
