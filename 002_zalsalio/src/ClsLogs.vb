@@ -65,20 +65,19 @@ Public Class ClsLogs
     ''' </summary>
     Public Sub SaveStationData(ItemIndex As Integer, strCall As String)
         Cursor.Current = Cursors.WaitCursor
-        Dim TmpItem = Item(ItemIndex)
+        Dim station = Item(ItemIndex)
         Try
             ' Insert log data
             Dim intHandAdded As Integer = 0
             ' Only a filename of exactly "Hands Added" sets lHandAdded to 1. Any other value
             ' stores 0.
-            If (TmpItem.lFilename = "Hands Added") Then intHandAdded = 1
+            If (station.lFilename = "Hands Added") Then intHandAdded = 1
             ' The multiplier has a floor of 1, so a log with no multipliers still scores its
             ' points. For example, 42 points with 0 multipliers gives 42, and with 3 gives 126.
             ' The 1L makes the product Long.
-            Dim lngTotalScore As Long = TmpItem.lPoints * Math.Max(TmpItem.lMultiplayers, 1L)
+            Dim lngTotalScore As Long = station.lPoints * Math.Max(station.lMultiplayers, 1L)
 
-            Dim connString As String = BasDataTools.strConnectCommand
-            Using conn As SqlClient.SqlConnection = CType(BasDataTools.CreateConnection(connString), SqlClient.SqlConnection)
+            Using conn As SqlClient.SqlConnection = CType(BasDataTools.CreateConnection(BasDataTools.strConnectCommand), SqlClient.SqlConnection)
                 conn.Open()
 
                 ' The delete and the insert share one transaction. If the insert fails after the
@@ -92,7 +91,7 @@ Public Class ClsLogs
                 End Using
 
                 'SQL Server version of command.
-                Dim checkCmd As String = "INSERT INTO Logs (
+                Dim sqlInsertQuery As String = "INSERT INTO Logs (
                 lContest, lCallsign, lOperator, lBand, lMode, lPower, lClass, 
                 lAssisted, lReference, lOperators, lDuplicates, lName, lAddress, 
                 lEmail, lFilename, lMultiplayers, lpoints, lScoretotal, lQsos, 
@@ -104,11 +103,11 @@ Public Class ClsLogs
                 @hand, @check
             )"
 
-                Using CheckCmdCheck As New SqlClient.SqlCommand(checkCmd, conn)
-                    CheckCmdCheck.Transaction = transaction
+                Using sqlInsertCommand As New SqlClient.SqlCommand(sqlInsertQuery, conn)
+                    sqlInsertCommand.Transaction = transaction
 
-                    With TmpItem
-                        Dim params = CheckCmdCheck.Parameters
+                    With station
+                        Dim params = sqlInsertCommand.Parameters
                         params.AddWithValue("@contest", .lContest)
                         params.AddWithValue("@call", .lCallsign)
                         params.AddWithValue("@oper", .lOperator)
@@ -132,7 +131,7 @@ Public Class ClsLogs
                         params.AddWithValue("@qsos", .lQSos)
                         params.AddWithValue("@hand", intHandAdded)
                         params.AddWithValue("@check", .lCheckLog)
-                        CheckCmdCheck.ExecuteNonQuery()
+                        sqlInsertCommand.ExecuteNonQuery()
                     End With
 
                 End Using
@@ -167,34 +166,34 @@ Public Class ClsLogs
             connSQL.Open()
             ' Rows come in callsign order, so Item(n) is the n-th station by callsign and not a
             ' database id.
-            Dim drMembers As System.Data.IDataReader = BasDataTools.ExecuteReader("SELECT * FROM Logs order by lCallsign", connSQL)
+            Dim drLogs As System.Data.IDataReader = BasDataTools.ExecuteReader("SELECT * FROM Logs order by lCallsign", connSQL)
 
-            While drMembers.Read()
+            While drLogs.Read()
                 Me.Add(Me.Count + 1)
                 With Me.Item(Me.Count)
-                    .lCallsign = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lCallsign")
-                    .lAddress = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lAddress")
-                    .lAssisted = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lAssisted")
-                    .lBand = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lBand")
-                    .lClass = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lClass")
-                    .lOperator = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lOperator")
+                    .lCallsign = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lCallsign")
+                    .lAddress = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lAddress")
+                    .lAssisted = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lAssisted")
+                    .lBand = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lBand")
+                    .lClass = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lClass")
+                    .lOperator = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lOperator")
                     ' The contest is fixed here rather than read from the row. SaveStationData
                     ' writes this value back.
                     .lContest = "NAVAL"
-                    .lName = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lname")
-                    .lDuplicates = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lDuplicates")
-                    .lOperators = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lOperators")
-                    .lPower = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lPower")
-                    .lMode = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lMode")
+                    .lName = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lname")
+                    .lDuplicates = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lDuplicates")
+                    .lOperators = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lOperators")
+                    .lPower = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lPower")
+                    .lMode = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lMode")
                     ' Points and multipliers are read as Integer. They are widened to Long only
                     ' when the total is computed on save.
-                    .lPoints = BasDataTools.GetValueOrDefault(Of Integer)(drMembers, "lPoints")
-                    .lMultiplayers = BasDataTools.GetValueOrDefault(Of Integer)(drMembers, "lMultiplayers")
-                    .lReference = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lReference")
-                    .lQSos = BasDataTools.GetValueOrDefault(Of Integer)(drMembers, "lQSos")
-                    .lEmail = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lEmail")
-                    .lFilename = BasDataTools.GetValueOrDefault(Of String)(drMembers, "lFilename")
-                    .lCheckLog = BasDataTools.GetValueOrDefault(Of Integer)(drMembers, "lCheckLog")
+                    .lPoints = BasDataTools.GetValueOrDefault(Of Integer)(drLogs, "lPoints")
+                    .lMultiplayers = BasDataTools.GetValueOrDefault(Of Integer)(drLogs, "lMultiplayers")
+                    .lReference = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lReference")
+                    .lQSos = BasDataTools.GetValueOrDefault(Of Integer)(drLogs, "lQSos")
+                    .lEmail = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lEmail")
+                    .lFilename = BasDataTools.GetValueOrDefault(Of String)(drLogs, "lFilename")
+                    .lCheckLog = BasDataTools.GetValueOrDefault(Of Integer)(drLogs, "lCheckLog")
                 End With
             End While
             connSQL.Close()

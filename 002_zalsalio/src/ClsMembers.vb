@@ -119,8 +119,7 @@ Public Class ClsMembers
     ''' </summary>
     Private Sub UpdateAccess()
         Try
-            Dim connectionString As String = BasDataTools.strConnectCommand
-            Using connection As New OleDbConnection(connectionString)
+            Using connection As New OleDbConnection(BasDataTools.strConnectCommand)
                 connection.Open()
                 ' STEP 1: DELETE ALL ROWS
 
@@ -141,11 +140,11 @@ Public Class ClsMembers
                     commandInsert.Parameters.Add("@Reference", OleDbType.VarChar).Value = Item(i).Reference
                     ' Names are trimmed and passed through Cle. An empty result is stored as NULL,
                     ' which the readers turn back into "".
-                    Dim varName As String = BasCommonTools.Cle(Trim(Item(i).Name))
-                    If String.IsNullOrEmpty(varName) Then
+                    Dim strName As String = BasCommonTools.Cle(Trim(Item(i).Name))
+                    If String.IsNullOrEmpty(strName) Then
                         commandInsert.Parameters.Add("@Name", OleDbType.VarChar).Value = DBNull.Value
                     Else
-                        commandInsert.Parameters.Add("@Name", OleDbType.VarChar).Value = varName
+                        commandInsert.Parameters.Add("@Name", OleDbType.VarChar).Value = strName
                     End If
 
                     commandInsert.Parameters.Add("@Pref", OleDbType.VarChar).Value = Item(i).Pref

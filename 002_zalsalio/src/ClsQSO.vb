@@ -82,10 +82,10 @@ Public Class ClsQso
         Try
             ' Nothing in any field is treated as an empty string, so missing data cannot throw
             ' here.
-            Dim lStart As String = If(qMessageIn, "")
-            Dim lSNd As String = If(qMessageOut, "")
-            Dim MyCsign As String = If(qStation, "")
-            Dim MyLogKEy As String = If(qLogKey, "")
+            Dim strMessageIn As String = If(qMessageIn, "")
+            Dim strMessageOut As String = If(qMessageOut, "")
+            Dim strStation As String = If(qStation, "")
+            Dim strLogKey As String = If(qLogKey, "")
 
             ' Only the upper-cased first two letters are compared. For example, "mi123" matches MI
             ' and scores 10, while "XX5" scores 1.
@@ -93,13 +93,13 @@ Public Class ClsQso
             Dim TwoCharIn As String = ""
             Dim TwoCharOut As String = ""
 
-            If lStart.Length >= 2 Then TwoCharIn = UCase(Left(lStart, 2))
-            If lSNd.Length >= 2 Then TwoCharOut = UCase(Left(lSNd, 2))
+            If strMessageIn.Length >= 2 Then TwoCharIn = UCase(Left(strMessageIn, 2))
+            If strMessageOut.Length >= 2 Then TwoCharOut = UCase(Left(strMessageOut, 2))
 
             ' Branch where I act as checklogger ???
-            If MyCsign <> MyLogKEy Then
+            If strStation <> strLogKey Then
 
-                If lStart.Trim = "" OrElse lSNd.Trim = "" Then
+                If strMessageIn.Trim = "" OrElse strMessageOut.Trim = "" Then
                     QPoint = 0
                     Exit Function
                 End If
@@ -152,20 +152,20 @@ Public Class ClsQso
         End If
 
         Try
-            Dim strNum As String()
-            ReDim strNum(9)
+            Dim strMemberships As String()
+            ReDim strMemberships(9)
             Dim TwoCharIn As String
             Dim TwoCharOut As String
-            strNum(0) = "MI"
-            strNum(1) = "FN"
-            strNum(2) = "GR"
-            strNum(3) = "IN"
-            strNum(4) = "MA"
-            strNum(5) = "MF"
-            strNum(6) = "CA"
-            strNum(7) = "PN"
-            strNum(8) = "RN"
-            strNum(9) = "YO"   'Memberships modif 16.06.2011
+            strMemberships(0) = "MI"
+            strMemberships(1) = "FN"
+            strMemberships(2) = "GR"
+            strMemberships(3) = "IN"
+            strMemberships(4) = "MA"
+            strMemberships(5) = "MF"
+            strMemberships(6) = "CA"
+            strMemberships(7) = "PN"
+            strMemberships(8) = "RN"
+            strMemberships(9) = "YO"   'Memberships modif 16.06.2011
             If qMessageIn.Length >= 2 Then
                 TwoCharIn = UCase(Left(qMessageIn, 2))
             Else
@@ -182,10 +182,10 @@ Public Class ClsQso
                     QPointOld = 0
                     Exit Function
                 End If
-                If strNum.Contains(TwoCharIn) OrElse strNum.Contains(TwoCharOut) Then QPointOld = 10 : Exit Function
+                If strMemberships.Contains(TwoCharIn) OrElse strMemberships.Contains(TwoCharOut) Then QPointOld = 10 : Exit Function
                 QPointOld = 1
             Else
-                If strNum.Contains(TwoCharIn) Then QPointOld = 10 : Exit Function
+                If strMemberships.Contains(TwoCharIn) Then QPointOld = 10 : Exit Function
                 QPointOld = 1
             End If
         Catch ex As Exception

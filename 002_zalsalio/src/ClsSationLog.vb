@@ -70,11 +70,11 @@ Public Class ClsSationLog
     End Function
     Function lPoints() As Integer
         Dim i As Integer
-        Dim strpointout As Integer = 0
+        Dim intPoints As Integer = 0
         For i = 1 To Count
-            strpointout = strpointout + Me.Item(i).QPoint
+            intPoints = intPoints + Me.Item(i).QPoint
         Next i
-        lPoints = strpointout
+        lPoints = intPoints
     End Function
     ''' <summary>
     ''' Callsigns of contacts with qDupe = 1, comma-separated in load order, with the trailing comma
@@ -99,16 +99,16 @@ Public Class ClsSationLog
     ''' </summary>
     Function lmultiplayers() As Integer
         Dim i As Integer
-        Dim strpointout As Integer = 0
+        Dim intMultipliers As Integer = 0
         For i = 1 To Count
             If Me.Item(i).QPoint() = 10 Then
-                strpointout = strpointout + 1
+                intMultipliers = intMultipliers + 1
             End If
         Next i
-        If strpointout = 0 Then
-            strpointout = 1
+        If intMultipliers = 0 Then
+            intMultipliers = 1
         End If
-        lmultiplayers = strpointout
+        lmultiplayers = intMultipliers
     End Function
     ''' <summary>
     ''' The first contact's mode is the reference, and any other mode gives "Mixed". With no
@@ -117,18 +117,18 @@ Public Class ClsSationLog
     Function lOpMode() As String
         Dim i As Integer
         Dim Multi As Boolean
-        Dim qmode As String = ""
+        Dim firstMode As String = ""
 
         For i = 1 To Count
-            If i = 1 Then qmode = Me.Item(i).qMode
-            If Me.Item(i).qMode <> qmode Then
+            If i = 1 Then firstMode = Me.Item(i).qMode
+            If Me.Item(i).qMode <> firstMode Then
                 Multi = True
             End If
         Next i
         If Multi = True Then
             lOpMode = "Mixed"
         Else
-            lOpMode = qmode
+            lOpMode = firstMode
         End If
     End Function
     ''' <summary>
@@ -173,11 +173,11 @@ Public Class ClsSationLog
     Function lOpBand() As String
         Dim i As Integer
         Dim Multi As Boolean
-        Dim qBand As Integer
+        Dim firstBand As Integer
 
         For i = 1 To Count
-            If i = 1 Then qBand = Me.Item(i).qBand
-            If Me.Item(i).qBand <> qBand Then
+            If i = 1 Then firstBand = Me.Item(i).qBand
+            If Me.Item(i).qBand <> firstBand Then
                 Multi = True
             End If
         Next i

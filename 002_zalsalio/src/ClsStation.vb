@@ -91,15 +91,15 @@ Public Class ClsStation
 
     Public Sub SubSaveLog()
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim a As Integer, aho As String = "", aDupes As Integer = 0
+        Dim a As Integer, strSql As String = "", aDupes As Integer = 0
         Dim database As IDbConnection = Nothing
         Try
-            Dim memail As New ClsStationEMail
-            memail.callsign = lCallsign
-            memail.name = lName
-            memail.email = lEmail
-            memail.SubSaveEmail()
-            memail = Nothing
+            Dim stationEmail As New ClsStationEMail
+            stationEmail.callsign = lCallsign
+            stationEmail.name = lName
+            stationEmail.email = lEmail
+            stationEmail.SubSaveEmail()
+            stationEmail = Nothing
 
             database = BasDataTools.CreateConnection(strConnectCommand)
             database.Open()
@@ -118,7 +118,7 @@ Public Class ClsStation
             command0.ExecuteNonQuery()
 
             command0.Parameters.Clear()
-            aho = "insert into Logs (" & _
+            strSql = "insert into Logs (" & _
             "lContest," & _
             "lCallsign," & _
             "lOperator," & _
@@ -147,33 +147,33 @@ Public Class ClsStation
             "lCheckLog" & _
             ") Values ("
 
-            aho = aho & Par(command0, lContest) & ","
-            aho = aho & Par(command0, lCallsign) & ","
-            aho = aho & Par(command0, lOperator) & ","
-            aho = aho & Par(command0, lBand) & ","
-            aho = aho & Par(command0, lMode) & ","
-            aho = aho & Par(command0, lPower) & ","
-            aho = aho & Par(command0, lClass) & ","
-            aho = aho & Par(command0, lAssisted) & ","
-            aho = aho & Par(command0, lOperators) & ","
-            aho = aho & Par(command0, lDuplicates) & ","
-            aho = aho & Par(command0, lName) & ","
-            aho = aho & Par(command0, Trim(lAddress)) & ","
-            aho = aho & Par(command0, lEmail) & ","
-            aho = aho & Par(command0, lFilename) & ","
-            aho = aho & Count & ",0,"
-            aho = aho & lEl & ","
-            aho = aho & lMultiplayers & ","
-            aho = aho & lPoints & ","
-            aho = aho & Par(command0, lOpBand) & ","
-            aho = aho & Par(command0, lOpMode) & ","
-            aho = aho & Par(command0, lMember) & ","
-            aho = aho & l1points & ","
-            aho = aho & l10points & ","
-            aho = aho & Par(command0, lReference) & ","
-            aho = aho & lCheckLog & ")"
+            strSql = strSql & Par(command0, lContest) & ","
+            strSql = strSql & Par(command0, lCallsign) & ","
+            strSql = strSql & Par(command0, lOperator) & ","
+            strSql = strSql & Par(command0, lBand) & ","
+            strSql = strSql & Par(command0, lMode) & ","
+            strSql = strSql & Par(command0, lPower) & ","
+            strSql = strSql & Par(command0, lClass) & ","
+            strSql = strSql & Par(command0, lAssisted) & ","
+            strSql = strSql & Par(command0, lOperators) & ","
+            strSql = strSql & Par(command0, lDuplicates) & ","
+            strSql = strSql & Par(command0, lName) & ","
+            strSql = strSql & Par(command0, Trim(lAddress)) & ","
+            strSql = strSql & Par(command0, lEmail) & ","
+            strSql = strSql & Par(command0, lFilename) & ","
+            strSql = strSql & Count & ",0,"
+            strSql = strSql & lEl & ","
+            strSql = strSql & lMultiplayers & ","
+            strSql = strSql & lPoints & ","
+            strSql = strSql & Par(command0, lOpBand) & ","
+            strSql = strSql & Par(command0, lOpMode) & ","
+            strSql = strSql & Par(command0, lMember) & ","
+            strSql = strSql & l1points & ","
+            strSql = strSql & l10points & ","
+            strSql = strSql & Par(command0, lReference) & ","
+            strSql = strSql & lCheckLog & ")"
 
-            command0.CommandText = aho
+            command0.CommandText = strSql
             command0.ExecuteNonQuery()
 
             ' The QSO date stays VB's text of it, as Jet reads a time alone (no date) as its day zero.
@@ -182,7 +182,7 @@ Public Class ClsStation
                 Try
 
                     command0.Parameters.Clear()
-                    aho = "insert into Qsos (" & _
+                    strSql = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -200,19 +200,19 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & Me(a).qDate & "'," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
 
                 Catch ex As Exception
                     aDupes += 1
                     command0.Parameters.Clear()
-                    aho = "insert into Qsos (" & _
+                    strSql = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -230,13 +230,13 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & Me(a).qDate & "'," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & aDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & aDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
                 End Try
             Next
@@ -246,15 +246,14 @@ Public Class ClsStation
 
             command0.Parameters.Clear()
             command0.CommandText = "Select Sum(qpoint) from qsos where qLogkey=" & Par(command0, lCallsign)
-            Dim p As Integer = Val(command0.ExecuteScalar() & "")
-            Dim m As Integer
+            Dim intPoints As Integer = Val(command0.ExecuteScalar() & "")
+            Dim intMultipliers As Integer
             If lClass <> "D" Then
                 command0.Parameters.Clear()
-                Dim strSQLLevel As String = "Select Count(*) FROM (Select DISTINCT qCallsign FROM Qsos WHERE qPoint = 10 And qLogkey = " & Par(command0, lCallsign) & ")"
-                command0.CommandText = strSQLLevel
-                m = command0.ExecuteScalar()
+                command0.CommandText = "Select Count(*) FROM (Select DISTINCT qCallsign FROM Qsos WHERE qPoint = 10 And qLogkey = " & Par(command0, lCallsign) & ")"
+                intMultipliers = command0.ExecuteScalar()
             Else
-                m = FcnMultiPlayersSWL(lCallsign)
+                intMultipliers = FcnMultiPlayersSWL(lCallsign)
             End If
 
             Dim strBuilder As New StringBuilder()
@@ -269,13 +268,13 @@ Public Class ClsStation
             Loop
             reader.Close()
             Dim mDupe As String = strBuilder.ToString.Trim
-            Dim ScoreTotal As Long = Math.Max(m, 1) * p
+            Dim ScoreTotal As Long = Math.Max(intMultipliers, 1) * intPoints
 
             command0.Parameters.Clear()
-            aho = "UPDATE logs SET lMultiplayers=" & m & ", " & "lPoints=" & p & ", " & "lScoretotal=" & ScoreTotal & ", " & _
-                  "lQsos=" & Count & ", " & "lDuplicates=" & Par(command0, CStr(mDupe)) & " " & _
+            strSql = "UPDATE logs SET lMultiplayers=" & intMultipliers & ", " & "lPoints=" & intPoints & ", " & "lScoretotal=" & ScoreTotal & ", " & _
+                  "lQsos=" & Count & ", " & "lDuplicates=" & Par(command0, mDupe) & " " & _
                   "WHERE lCallsign=" & Par(command0, lCallsign)
-            command0.CommandText = aho
+            command0.CommandText = strSql
             command0.ExecuteNonQuery()
 
 
@@ -283,8 +282,8 @@ Public Class ClsStation
 
                 command0.Parameters.Clear()
                 command0.CommandText = "Select Count(*) FROM (Select DISTINCT qBand FROM Qsos Where qStation=" & Par(command0, lCallsign) & ")"
-                Dim iband As Integer = command0.ExecuteScalar()
-                If iband = 1 Then
+                Dim intBandCount As Integer = command0.ExecuteScalar()
+                If intBandCount = 1 Then
                     lOpBand = "Single Band"
                 Else
                     lOpBand = "All Band"
@@ -302,7 +301,7 @@ Public Class ClsStation
 
                 End If
                 Dim bMultiOP As Boolean = False
-                Dim astr() As String = Trim(lOperators).Split(CChar(" "))
+                Dim astr() As String = Trim(lOperators).Split(" "c)
                 If UBound(astr) > 0 Then
                     bMultiOP = True
 
@@ -313,8 +312,8 @@ Public Class ClsStation
 
                 command0.Parameters.Clear()
                 command0.CommandText = "Select Count(*) FROM (Select DISTINCT qMode FROM Qsos Where qLogkey=" & Par(command0, lCallsign) & ")"
-                Dim memode As Integer = command0.ExecuteScalar()
-                If memode > 1 Then
+                Dim intModeCount As Integer = command0.ExecuteScalar()
+                If intModeCount > 1 Then
                     lOpMode = "Mixed"
                 Else
                     command0.Parameters.Clear()
@@ -331,9 +330,9 @@ Public Class ClsStation
                 If BasNavy.IsClubCall(lCallsign) Then lClass = "E"
 
                 command0.Parameters.Clear()
-                aho = "Update logs set lMember=" & Par(command0, lMember) & ",lOpMode=" & Par(command0, lOpMode) & ",lOpBand=" & Par(command0, lOpBand) & ",lClass=" & Par(command0, lClass) & " where lCallsign=" & Par(command0, lCallsign)
+                strSql = "Update logs set lMember=" & Par(command0, lMember) & ",lOpMode=" & Par(command0, lOpMode) & ",lOpBand=" & Par(command0, lOpBand) & ",lClass=" & Par(command0, lClass) & " where lCallsign=" & Par(command0, lCallsign)
 
-                command0.CommandText = aho
+                command0.CommandText = strSql
                 command0.ExecuteNonQuery()
 
             Else
@@ -383,16 +382,16 @@ Public Class ClsStation
     Public Sub SubSaveLogSWL()
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim a As Integer
-        Dim aho As String
+        Dim strSql As String
         Dim aDupes As Integer = 0
         Dim database As IDbConnection = Nothing
         Try
-            Dim memail As New ClsStationEMail
-            memail.callsign = lCallsign
-            memail.name = lName
-            memail.email = lEmail
-            memail.SubSaveEmail()
-            memail = Nothing
+            Dim stationEmail As New ClsStationEMail
+            stationEmail.callsign = lCallsign
+            stationEmail.name = lName
+            stationEmail.email = lEmail
+            stationEmail.SubSaveEmail()
+            stationEmail = Nothing
 
             lMember = "SWL Station"
             lClass = "D"
@@ -413,7 +412,7 @@ Public Class ClsStation
             command0.ExecuteNonQuery()
 
             command0.Parameters.Clear()
-            aho = "insert into Logs (" & _
+            strSql = "insert into Logs (" & _
                     "lContest," & _
                     "lCallsign," & _
                     "lOperator," & _
@@ -442,33 +441,33 @@ Public Class ClsStation
                     "lCheckLog" & _
                     ") Values ("
 
-            aho = aho & Par(command0, lContest) & ","
-            aho = aho & Par(command0, lCallsign) & ","
-            aho = aho & Par(command0, lOperator) & ","
-            aho = aho & Par(command0, lBand) & ","
-            aho = aho & Par(command0, lMode) & ","
-            aho = aho & Par(command0, lPower) & ","
-            aho = aho & Par(command0, lClass) & ","
-            aho = aho & Par(command0, lAssisted) & ","
-            aho = aho & Par(command0, lOperators) & ","
-            aho = aho & Par(command0, lDuplicates) & ","
-            aho = aho & Par(command0, lName) & ","
-            aho = aho & Par(command0, Trim(lAddress)) & ","
-            aho = aho & Par(command0, lEmail) & ","
-            aho = aho & Par(command0, lFilename) & ","
-            aho = aho & Count & ",0,"
-            aho = aho & lEl & ","
-            aho = aho & lMultiplayers & ","
-            aho = aho & lPoints & ","
-            aho = aho & Par(command0, lOpBand) & ","
-            aho = aho & Par(command0, lOpMode) & ","
-            aho = aho & Par(command0, lMember) & ","
-            aho = aho & l1points & ","
-            aho = aho & l10points & ","
-            aho = aho & Par(command0, lReference) & ","
-            aho = aho & lCheckLog & ")"
+            strSql = strSql & Par(command0, lContest) & ","
+            strSql = strSql & Par(command0, lCallsign) & ","
+            strSql = strSql & Par(command0, lOperator) & ","
+            strSql = strSql & Par(command0, lBand) & ","
+            strSql = strSql & Par(command0, lMode) & ","
+            strSql = strSql & Par(command0, lPower) & ","
+            strSql = strSql & Par(command0, lClass) & ","
+            strSql = strSql & Par(command0, lAssisted) & ","
+            strSql = strSql & Par(command0, lOperators) & ","
+            strSql = strSql & Par(command0, lDuplicates) & ","
+            strSql = strSql & Par(command0, lName) & ","
+            strSql = strSql & Par(command0, Trim(lAddress)) & ","
+            strSql = strSql & Par(command0, lEmail) & ","
+            strSql = strSql & Par(command0, lFilename) & ","
+            strSql = strSql & Count & ",0,"
+            strSql = strSql & lEl & ","
+            strSql = strSql & lMultiplayers & ","
+            strSql = strSql & lPoints & ","
+            strSql = strSql & Par(command0, lOpBand) & ","
+            strSql = strSql & Par(command0, lOpMode) & ","
+            strSql = strSql & Par(command0, lMember) & ","
+            strSql = strSql & l1points & ","
+            strSql = strSql & l10points & ","
+            strSql = strSql & Par(command0, lReference) & ","
+            strSql = strSql & lCheckLog & ")"
 
-            command0.CommandText = aho
+            command0.CommandText = strSql
             command0.ExecuteNonQuery()
 
             ' The QSO date stays VB's text of it, as Jet reads a time alone (no date) as its day zero.
@@ -477,7 +476,7 @@ Public Class ClsStation
                 Try
 
                     command0.Parameters.Clear()
-                    aho = "insert into Qsos (" & _
+                    strSql = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -495,19 +494,19 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & Me(a).qDate & "'," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
 
                 Catch ex As Exception
                     aDupes += 1
                     command0.Parameters.Clear()
-                    aho = "insert into Qsos (" & _
+                    strSql = "insert into Qsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -525,13 +524,13 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & CDate(Me(a).qDate) & "'," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & ",'" & Me(a).qDate & "'," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & aDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & aDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
                 End Try
             Next
@@ -580,16 +579,16 @@ Public Class ClsStation
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
             Dim a As Integer
-            Dim aho As String
+            Dim strSql As String
 
             For a = 1 To Count
                 Try
 
                     ' The QSO date stays VB's text of it, as Jet reads a time alone (no date) as its day zero.
                     Using database As IDbConnection = BasDataTools.CreateConnection(strConnectCommand), command0 As IDbCommand = database.CreateCommand()
-                        aho = "INSERT INTO qsos (qDate,qCallsign,qBand,qMode,qSent,qMsgOut,qReceived,qMsgIn,qPoints) " &
+                        strSql = "INSERT INTO qsos (qDate,qCallsign,qBand,qMode,qSent,qMsgOut,qReceived,qMsgIn,qPoints) " &
                             "VALUES ('" & Me(a).qDate & "'," & Par(command0, Me(a).qCallsign) & "," & Me(a).qBand & "," & Par(command0, Me(a).qMode) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qMessageOut) & "," & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qMessageIn) & "," & Me(a).QPoint & ")"
-                        command0.CommandText = aho
+                        command0.CommandText = strSql
                         database.Open()
                         command0.ExecuteNonQuery()
                     End Using
@@ -637,7 +636,7 @@ Public Class ClsStation
     End Function
     Public Sub SubSaveLogToServer()
         Dim a As Integer
-        Dim aho As String
+        Dim strSql As String
         Dim iDupes As Integer = 0
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim database As IDbConnection = BasDataTools.CreateConnection(connectionStringSQL)
@@ -653,7 +652,7 @@ Public Class ClsStation
             command0.ExecuteNonQuery()
 
             command0.Parameters.Clear()
-            aho = "insert into ELogs (" & _
+            strSql = "insert into ELogs (" & _
             "lContest," & _
             "lCallsign," & _
             "lOperator," & _
@@ -682,34 +681,34 @@ Public Class ClsStation
             "lCheckLog" & _
             ") Values ("
 
-            aho = aho & Par(command0, lContest) & ","
-            aho = aho & Par(command0, lCallsign) & ","
-            aho = aho & Par(command0, lOperator) & ","
-            aho = aho & Par(command0, lBand) & ","
-            aho = aho & Par(command0, lMode) & ","
-            aho = aho & Par(command0, lPower) & ","
-            aho = aho & Par(command0, lClass) & ","
-            aho = aho & Par(command0, lAssisted) & ","
-            aho = aho & Par(command0, lOperators) & ","
-            aho = aho & Par(command0, lDuplicates) & ","
-            aho = aho & Par(command0, lName) & ","
-            aho = aho & Par(command0, Trim(lAddress)) & ","
-            aho = aho & Par(command0, lEmail) & ","
-            aho = aho & Par(command0, lFilename) & ","
-            aho = aho & Count & ",0,"
-            aho = aho & lEl & ","
-            aho = aho & lMultiplayers & ","
-            aho = aho & lPoints & ","
-            aho = aho & Par(command0, lOpBand) & ","
-            aho = aho & Par(command0, lOpMode) & ","
-            aho = aho & Par(command0, lMember) & ","
-            aho = aho & l1points & ","
-            aho = aho & l10points & ","
-            aho = aho & Par(command0, lReference) & ","
-            aho = aho & lCheckLog & ")"
+            strSql = strSql & Par(command0, lContest) & ","
+            strSql = strSql & Par(command0, lCallsign) & ","
+            strSql = strSql & Par(command0, lOperator) & ","
+            strSql = strSql & Par(command0, lBand) & ","
+            strSql = strSql & Par(command0, lMode) & ","
+            strSql = strSql & Par(command0, lPower) & ","
+            strSql = strSql & Par(command0, lClass) & ","
+            strSql = strSql & Par(command0, lAssisted) & ","
+            strSql = strSql & Par(command0, lOperators) & ","
+            strSql = strSql & Par(command0, lDuplicates) & ","
+            strSql = strSql & Par(command0, lName) & ","
+            strSql = strSql & Par(command0, Trim(lAddress)) & ","
+            strSql = strSql & Par(command0, lEmail) & ","
+            strSql = strSql & Par(command0, lFilename) & ","
+            strSql = strSql & Count & ",0,"
+            strSql = strSql & lEl & ","
+            strSql = strSql & lMultiplayers & ","
+            strSql = strSql & lPoints & ","
+            strSql = strSql & Par(command0, lOpBand) & ","
+            strSql = strSql & Par(command0, lOpMode) & ","
+            strSql = strSql & Par(command0, lMember) & ","
+            strSql = strSql & l1points & ","
+            strSql = strSql & l10points & ","
+            strSql = strSql & Par(command0, lReference) & ","
+            strSql = strSql & lCheckLog & ")"
 
 
-            command0.CommandText = aho
+            command0.CommandText = strSql
             command0.ExecuteNonQuery()
 
             For a = 1 To Count
@@ -717,7 +716,7 @@ Public Class ClsStation
                 Try
 
                     command0.Parameters.Clear()
-                    aho = "insert into EQsos (" & _
+                    strSql = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -735,20 +734,20 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, Me(a).qLogKey) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & Me(a).qDupe & "," & Me(a).QPoint & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, Me(a).qLogKey) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
 
                 Catch ex As Exception
                     iDupes += 1
 
                     command0.Parameters.Clear()
-                    aho = "insert into EQsos (" & _
+                    strSql = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -766,13 +765,13 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & iDupes & ",0,0,'Dupe'," & Par(command0, Me(a).qLogKey) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & iDupes & ",0,0,'Dupe'," & Par(command0, Me(a).qLogKey) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
 
                 End Try
@@ -796,7 +795,7 @@ Public Class ClsStation
     End Sub
     Public Sub SubSaveLogToServerSWL()
         Dim a As Integer
-        Dim aho As String
+        Dim strSql As String
         Dim iDupes As Integer = 0
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Dim database As IDbConnection = BasDataTools.CreateConnection(connectionStringSQL)
@@ -812,7 +811,7 @@ Public Class ClsStation
             command0.ExecuteNonQuery()
 
             command0.Parameters.Clear()
-            aho = "insert into ELogs (" & _
+            strSql = "insert into ELogs (" & _
             "lContest," & _
             "lCallsign," & _
             "lOperator," & _
@@ -841,34 +840,34 @@ Public Class ClsStation
             "lCheckLog" & _
             ") Values ("
 
-            aho = aho & Par(command0, lContest) & ","
-            aho = aho & Par(command0, lCallsign) & ","
-            aho = aho & Par(command0, lOperator) & ","
-            aho = aho & Par(command0, lBand) & ","
-            aho = aho & Par(command0, lMode) & ","
-            aho = aho & Par(command0, lPower) & ","
-            aho = aho & Par(command0, lClass) & ","
-            aho = aho & Par(command0, lAssisted) & ","
-            aho = aho & Par(command0, lOperators) & ","
-            aho = aho & Par(command0, lDuplicates) & ","
-            aho = aho & Par(command0, lName) & ","
-            aho = aho & Par(command0, Trim(lAddress)) & ","
-            aho = aho & Par(command0, lEmail) & ","
-            aho = aho & Par(command0, lFilename) & ","
-            aho = aho & Count & ",0,"
-            aho = aho & lEl & ","
-            aho = aho & lMultiplayers & ","
-            aho = aho & lPoints & ","
-            aho = aho & Par(command0, lOpBand) & ","
-            aho = aho & Par(command0, lOpMode) & ","
-            aho = aho & Par(command0, lMember) & ","
-            aho = aho & l1points & ","
-            aho = aho & l10points & ","
-            aho = aho & Par(command0, lReference) & ","
-            aho = aho & lCheckLog & ")"
+            strSql = strSql & Par(command0, lContest) & ","
+            strSql = strSql & Par(command0, lCallsign) & ","
+            strSql = strSql & Par(command0, lOperator) & ","
+            strSql = strSql & Par(command0, lBand) & ","
+            strSql = strSql & Par(command0, lMode) & ","
+            strSql = strSql & Par(command0, lPower) & ","
+            strSql = strSql & Par(command0, lClass) & ","
+            strSql = strSql & Par(command0, lAssisted) & ","
+            strSql = strSql & Par(command0, lOperators) & ","
+            strSql = strSql & Par(command0, lDuplicates) & ","
+            strSql = strSql & Par(command0, lName) & ","
+            strSql = strSql & Par(command0, Trim(lAddress)) & ","
+            strSql = strSql & Par(command0, lEmail) & ","
+            strSql = strSql & Par(command0, lFilename) & ","
+            strSql = strSql & Count & ",0,"
+            strSql = strSql & lEl & ","
+            strSql = strSql & lMultiplayers & ","
+            strSql = strSql & lPoints & ","
+            strSql = strSql & Par(command0, lOpBand) & ","
+            strSql = strSql & Par(command0, lOpMode) & ","
+            strSql = strSql & Par(command0, lMember) & ","
+            strSql = strSql & l1points & ","
+            strSql = strSql & l10points & ","
+            strSql = strSql & Par(command0, lReference) & ","
+            strSql = strSql & lCheckLog & ")"
 
 
-            command0.CommandText = aho
+            command0.CommandText = strSql
             command0.ExecuteNonQuery()
 
             For a = 1 To Count
@@ -876,7 +875,7 @@ Public Class ClsStation
                 Try
 
                     command0.Parameters.Clear()
-                    aho = "insert into EQsos (" & _
+                    strSql = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -894,20 +893,20 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, UCase(Me(a).qMessageIn)) & "," & Par(command0, UCase(Me(a).qMessageOut)) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & Me(a).qDupe & "," & Me(a).qPointx & "," & Me(a).QConf & "," & Par(command0, Me(a).QInf) & "," & Par(command0, lCallsign) & ")"
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
 
                 Catch ex As Exception
                     iDupes += 1
 
                     command0.Parameters.Clear()
-                    aho = "insert into EQsos (" & _
+                    strSql = "insert into EQsos (" & _
             "qWdate," & _
             "qUtc," & _
             "qDate," & _
@@ -925,14 +924,14 @@ Public Class ClsStation
             "qInf," & _
             "qLogKey) Values ("
 
-                    aho = aho & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
+                    strSql = strSql & Par(command0, Me(a).qWdate) & "," & Par(command0, Me(a).qUtc) & "," & Par(command0, SQLPvm(Me(a).qDate)) & "," & Par(command0, Me(a).qStation) & "," & _
                         Par(command0, Me(a).qMode) & ","
-                    aho = aho & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
-                    aho = aho & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
-                    aho = aho & iDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
+                    strSql = strSql & Par(command0, Me(a).qCallsign) & "," & Par(command0, Me(a).qMessageIn) & "," & Par(command0, Me(a).qMessageOut) & ","
+                    strSql = strSql & Par(command0, Me(a).qRvd) & "," & Par(command0, Me(a).qSnd) & "," & Par(command0, Me(a).qBand) & ","
+                    strSql = strSql & iDupes & ",0,0,'Dupe'," & Par(command0, lCallsign) & ")"
 
 
-                    command0.CommandText = aho
+                    command0.CommandText = strSql
                     command0.ExecuteNonQuery()
                 End Try
 
@@ -965,16 +964,16 @@ Public Class ClsStation
                 databaseConnection.Open()
 
                 Dim a As Integer
-                Dim aho As String
+                Dim strSql As String
                 Dim iPoints As Integer
 
                 For a = 1 To Count
                     Try
                         iPoints = Me(a).QPoint
                         If Len(Trim(Me(a).qMessageOut + vbNullString)) = 0 Or Len(Trim(Me(a).qMessageIn + vbNullString)) = 0 Then iPoints = 0
-                        aho = "INSERT INTO qsos (qDate,qLogKey, qCallsign1, qCallsign2, qBand, qMode, qReport1, qMsg1, qReport2, qMsg2, qPoints) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
+                        strSql = "INSERT INTO qsos (qDate,qLogKey, qCallsign1, qCallsign2, qBand, qMode, qReport1, qMsg1, qReport2, qMsg2, qPoints) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
 
-                        Using commandInsert As New OleDbCommand(aho, databaseConnection)
+                        Using commandInsert As New OleDbCommand(strSql, databaseConnection)
                             Dim p = commandInsert.Parameters
 
                             p.AddWithValue("@qDate", Me(a).qDate)

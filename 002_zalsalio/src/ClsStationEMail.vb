@@ -23,13 +23,13 @@ Public Class ClsStationEMail
             Exit Sub
         End If
         Try
-            Dim SqlStationEmails As New SqlClient.SqlConnection(connectionStringSQL)
-            SqlStationEmails.Open()
+            Dim connStationEmails As New SqlClient.SqlConnection(connectionStringSQL)
+            connStationEmails.Open()
             ' Delete-then-insert keeps one row per callsign, so a later save replaces the earlier
             ' name and email. The email is stored lower-cased.
-            UpDataWithSQLserver(SqlStationEmails, "delete from stationemails where callsign='" & Replace(callsign, "'", "''") & "'")
-            UpDataWithSQLserver(SqlStationEmails, "insert into stationemails (callsign,name,email) values ('" & Replace(callsign, "'", "''") & "','" & Cle(name) & "','" & Replace(LCase(email), "'", "''") & "')")
-            SqlStationEmails.Close()
+            UpDataWithSQLserver(connStationEmails, "delete from stationemails where callsign='" & Replace(callsign, "'", "''") & "'")
+            UpDataWithSQLserver(connStationEmails, "insert into stationemails (callsign,name,email) values ('" & Replace(callsign, "'", "''") & "','" & Cle(name) & "','" & Replace(LCase(email), "'", "''") & "')")
+            connStationEmails.Close()
         Catch ex As Exception
             Dim strProc As String = System.Reflection.MethodBase.GetCurrentMethod().Name
             LogError(Err, "Error in metod " & strProc & ": " & ex.Message)

@@ -44,14 +44,14 @@ Public Class ClsStyle
             reader.Close()
             cn.Close()
         End Try
-        Dim bitst As FontStyle = FontStyle.Regular
-        Dim bitit As FontStyle = FontStyle.Regular
+        Dim boldStyle As FontStyle = FontStyle.Regular
+        Dim italicStyle As FontStyle = FontStyle.Regular
         objSolidBrush = New SolidBrush(fontcolor)
         If lBold Then
-            bitst = FontStyle.Bold
+            boldStyle = FontStyle.Bold
         End If
         If lItallic Then
-            bitit = FontStyle.Italic
+            italicStyle = FontStyle.Italic
         End If
 
         ' The ContestName style supplies its own text and ignores strText.
@@ -62,20 +62,18 @@ Public Class ClsStyle
         ' A name with no row leaves Enable off, and with it the font size 0: nothing is measured
         ' or drawn.
         If lEnable Then
-            Dim sizef As SizeF
-            Dim objFont As New Font(strFont, intfontsize, bitst Or bitit)
+            Dim textSize As SizeF
+            Dim objFont As New Font(strFont, intfontsize, boldStyle Or italicStyle)
 
-            sizef = g.MeasureString(strText, objFont)
+            textSize = g.MeasureString(strText, objFont)
 
             ' x = 0 centres the text across intImgWidth, with y as the top edge. Otherwise x,y is
             ' the text's centre: x = 400 with a 200-wide text gives a left edge of 300.
             If x = 0 Then
-                x = (intImgWidth - sizef.Width) / 2
+                x = (intImgWidth - textSize.Width) / 2
             Else
-                Dim s1 As Integer = x
-                Dim s2 As Integer = y
-                x = s1 - CInt(sizef.Width / 2)
-                y = s2 - CInt(sizef.Height / 2)
+                x = x - CInt(textSize.Width / 2)
+                y = y - CInt(textSize.Height / 2)
             End If
 
             g.DrawString(strText, objFont, objSolidBrush, x, y)

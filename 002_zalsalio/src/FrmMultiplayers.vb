@@ -24,8 +24,8 @@ Public Class FrmMultiplayers
 
         If strDatabase = "Naval Logger SWL.mdb" Then
             FcnCountSWLMultiplayers()
-            For Each member As clsMultiplayers In Multiplayers
-                tbl.Rows.Add(member.Callsign, member.Navalid)
+            For Each multiplier As clsMultiplayers In Multiplayers
+                tbl.Rows.Add(multiplier.Callsign, multiplier.Navalid)
             Next
         Else
             Dim conn As IDbConnection = CreateConnection(strConnectCommand)
